@@ -1,0 +1,67 @@
+Partial Class fmMain
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents pnlBottom As System.Windows.Forms.Panel
+    Friend WithEvents pnlTop As System.Windows.Forms.Panel
+    Friend WithEvents pnlMain As System.Windows.Forms.Panel
+    Friend WithEvents C1SizerLight1 As C1.Win.C1Sizer.C1SizerLight
+    Friend WithEvents cmdExit As System.Windows.Forms.Button
+    Friend WithEvents lblMode As System.Windows.Forms.Label
+    Friend WithEvents lblDate As System.Windows.Forms.Label
+    Friend WithEvents lblMsg As System.Windows.Forms.Label
+    Friend WithEvents Timer1 As System.Windows.Forms.Timer
+    Friend WithEvents TabPage As C1.Win.C1Command.C1DockingTab
+    Friend WithEvents pag1 As C1.Win.C1Command.C1DockingTabPage
+    Friend WithEvents pag2 As C1.Win.C1Command.C1DockingTabPage
+    Friend WithEvents pag3 As C1.Win.C1Command.C1DockingTabPage
+    Friend WithEvents fgList As C1.Win.C1FlexGrid.Classic.C1FlexGridClassic
+    Friend WithEvents txtP0 As System.Windows.Forms.TextBox
+    Friend WithEvents lblProgID As System.Windows.Forms.Label
+    Friend WithEvents cmdRecoverPOS As System.Windows.Forms.Button
+    Friend WithEvents txtP1 As System.Windows.Forms.TextBox
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents cboUsbDiskC As System.Windows.Forms.ComboBox
+    Friend WithEvents lblTitle As System.Windows.Forms.Label
+    Friend WithEvents cmdUpdateExe As System.Windows.Forms.Button
+    Friend WithEvents cboUsbDiskD As System.Windows.Forms.ComboBox
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents cmdRestoreDB As System.Windows.Forms.Button
+    Friend WithEvents cmdInternetTest As System.Windows.Forms.Button
+    Friend WithEvents cmdRestoreInvE As System.Windows.Forms.Button
+    Friend WithEvents cmdClearInvE As System.Windows.Forms.Button
+    Friend WithEvents cmdRestoreReg As System.Windows.Forms.Button
+    Friend WithEvents cmdViewPOStxt As System.Windows.Forms.Button
+    Friend WithEvents cmdSQLmangr As System.Windows.Forms.Button
+    Friend WithEvents cmdDetachDB As System.Windows.Forms.Button
+    Friend WithEvents cmdBackupSQLData As System.Windows.Forms.Button
+    Friend WithEvents cmdInitSQLData As System.Windows.Forms.Button
+    Friend WithEvents pag4 As C1.Win.C1Command.C1DockingTabPage
+    Friend WithEvents cmdStartSQL As System.Windows.Forms.Button
+    Friend WithEvents cmdStopSQL As System.Windows.Forms.Button
+    Friend WithEvents txtP2 As System.Windows.Forms.TextBox
+    Friend WithEvents cmdUpdateSelectEXE As System.Windows.Forms.Button
+    Friend WithEvents fgBK35EXE As C1.Win.C1FlexGrid.Classic.C1FlexGridClassic
+    Friend WithEvents cmdCheckDB As System.Windows.Forms.Button
+    Friend WithEvents cmdRepairDB As System.Windows.Forms.Button
+    Friend WithEvents cmdUpdateOtherEXE As System.Windows.Forms.Button
+    Friend WithEvents cmdAttachDB As System.Windows.Forms.Button
+    Friend WithEvents cmdUploadCust As System.Windows.Forms.Button
+    Friend WithEvents cmdUpdateBK35EXE As System.Windows.Forms.Button
+    Friend WithEvents cmdUpdateAP7EXE As System.Windows.Forms.Button
+    Friend WithEvents cmdTaskMgr As System.Windows.Forms.Button
+    Friend WithEvents cmdRecoverWS As System.Windows.Forms.Button
+    Friend WithEvents cmdInstallJRE As System.Windows.Forms.Button
+    Friend WithEvents cmdDiskMgmt As System.Windows.Forms.Button
+    Friend WithEvents txtDateE As System.Windows.Forms.TextBox
+    Friend WithEvents txtDateB As System.Windows.Forms.TextBox
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents cmdFix200804 As System.Windows.Forms.Button
+    Friend WithEvents chkFixOnly As System.Windows.Forms.CheckBox
+    Friend WithEvents cmdFixInvE_RPSC As System.Windows.Forms.Button
+    Friend WithEvents fgCheckInv As C1.Win.C1FlexGrid.Classic.C1FlexGridClassic
+    Friend WithEvents cmdFixOPdate As System.Windows.Forms.Button
+    Friend WithEvents cmdFixInvE_FIBO As System.Windows.Forms.Button
+    Friend WithEvents cmdCopyEXE As System.Windows.Forms.Button
+
+End Class
