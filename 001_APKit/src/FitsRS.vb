@@ -84,7 +84,7 @@ Public Class FitsRS
     ''' </summary>
     ''' <param name="piIndex">欄位索引</param>
     ''' <remarks></remarks>
-    Public ReadOnly Property Item(piIndex As Integer) As String Implements IRecordSetBase.Item
+    Default Public ReadOnly Property Item(piIndex As Integer) As String Implements IRecordSetBase.Item
         Get
             Dim lsText As String
 
@@ -127,7 +127,7 @@ Public Class FitsRS
     ''' </summary>
     ''' <param name="psFieldName">欄位名</param>
     ''' <remarks></remarks>
-    Public ReadOnly Property Item(psFieldName As String) As String Implements IRecordSetBase.Item
+    Default Public ReadOnly Property Item(psFieldName As String) As String Implements IRecordSetBase.Item
         Get
             Dim liIndex As Integer = IndexOf(psFieldName)
             Return Item(liIndex)

@@ -4,12 +4,12 @@ Imports System.Text
 ''' it.
 ''' </summary>
 Public Interface IRecordSetBase
-ReadOnly Property Item(ByVal Index As Integer) As String
+Default ReadOnly Property Item(ByVal Index As Integer) As String
 ''' <summary>
 ''' Overloads differ only by parameter type, so an Integer argument always selects the index
 ''' overload.
 ''' </summary>
-ReadOnly Property Item(ByVal FieldName As String) As String
+Default ReadOnly Property Item(ByVal FieldName As String) As String
 ReadOnly Property EOF As Boolean
 Function MoveNext() As Boolean
 Function MovePrevious() As Boolean

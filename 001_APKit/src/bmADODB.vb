@@ -69,7 +69,7 @@ EXIT_LINE:
         Dim rsTable As Recordset
         TableExists = False
         If pCnt Is Nothing Then Exit Function
-        If pCnt.IsOpen = False Then Exit Function
+        If pCnt.State <> 1 Then Exit Function
         vSQL = "Select count(*) from " & pvTableName
         vSQL = vSQL & " Where 1 <> 1 "
         rsTable = pCnt.Execute(vSQL)
@@ -715,7 +715,7 @@ EXIT_LINE:
         End Try
     End Sub
 
-    Public Sub WriteAPLog(ByVal psProgID As String, ByVal psActionID As String, _
+    Public Sub WriteAPLog2(ByVal psProgID As String, ByVal psActionID As String, _
        ByVal psLogMsg As String, ByVal psRemark As String, _
        Optional ByRef pCnt As Connection = Nothing)
         psLogMsg = Replace(psLogMsg, vbCr, "")

@@ -114,7 +114,7 @@ Partial Module bmBK3
         goFC.Execute(vSQL, vRecAffected)
 
         ' UCardLog2 is cleared only where the table exists in this database.
-        If DBTableExists(gCnt, "UCardLog2") Then
+        If DBTableExists(goFC, "UCardLog2") Then
             TableName = "UCardLog2"
             vSQL = "DELETE FROM " & TableName
             vSQL = vSQL & " WHERE OPDate = " & goFC.QuotDate(OPDate)

@@ -24,6 +24,11 @@ Imports APKit.ReportClass
 
 Partial Module bmBase
 #Region "COM Port"
+    '客顯器控制碼
+    Private Const ESC As String = Chr(27)
+    Private Const CTRLL As String = Chr(12)
+    Private Const NAK As String = Chr(21)
+
     Public Sub DispCD(ByVal pvCDtype As String, ByVal psCDPort As String, ByVal pvLine1 As String, ByVal pvLine2 As String, ByVal pvLine3 As String)
         '顯示客顯器內容
         Dim pnCD As IntPtr '客顯通訊

@@ -63,6 +63,7 @@ Partial Module bmBase
   Private Const GENERIC_WRITE As Integer = &H40000000
   Private Const OPEN_EXISTING As Integer = 3
   Private Const FILE_ATTRIBUTE_NORMAL As Integer = &H80
+  Private Const INVALID_HANDLE_VALUE As Integer = -1
 
   Private Declare Auto Function CreateFile Lib "kernel32.dll" Alias "CreateFile" (ByVal lpFileName As String, ByVal dwDesiredAccess As Integer, ByVal dwShareMode As Integer, ByVal lpSecurityAttributes As IntPtr, ByVal dwCreationDisposition As Integer, ByVal dwFlagsAndAttributes As Integer, ByVal hTemplateFile As IntPtr) As IntPtr
   Private Declare Auto Function GetCommState Lib "kernel32.dll" (ByVal nCid As IntPtr, ByRef lpDCB As DCB) As Boolean

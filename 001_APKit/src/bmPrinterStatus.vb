@@ -186,9 +186,9 @@ Module bmPrinterStatus
     Public Function StripNulls(ByVal OriginalStr As String) As String
         '  This removes the extra Nulls so String comparisons will work
 
-        If (InStr(OriginalStr, Chr$(0)) > 0) Then
+        If (InStr(OriginalStr, Chr(0)) > 0) Then
             OriginalStr = Left(OriginalStr, InStr(OriginalStr, _
-                                                  Chr$(0)) - 1)
+                                                  Chr(0)) - 1)
         End If
 
         StripNulls = OriginalStr

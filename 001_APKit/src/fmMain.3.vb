@@ -613,6 +613,7 @@ ErrorHand:
         Dim liCnt As Integer
         Dim lsSrh As String, lsInv_Last As String, lsInvDate As String
         Dim lsShow As String, lsStoreID As String
+        Dim lsBNo As String, lsBakPath As String
 
         lbRet = False
 

@@ -1,0 +1,43 @@
+''' <summary>
+''' Answers the program's modal dialogs as a user would: each answer waits until a dialog of its
+''' type is shown, then acts on it (picks a row, types, presses a button), in the order given.
+''' The text of each frmMsg and frmSure shown is kept in Seen.
+''' </summary>
+Public Class Dialogs
+    Implements IDisposable
+
+    Private ReadOnly _answers As New Queue(Of KeyValuePair(Of Type, Action(Of Form)))
+    Private WithEvents _timer As New Timer With {.Interval = 50}
+    Public ReadOnly Seen As New List(Of String)
+
+    Public Function Answer(Of T As Form)(ByVal pAction As Action(Of T)) As Dialogs
+        _answers.Enqueue(New KeyValuePair(Of Type, Action(Of Form))(GetType(T), Sub(f) pAction(CType(f, T))))
+        _timer.Start()
+        Return Me
+    End Function
+
+    Private Sub Tick(sender As Object, e As EventArgs) Handles _timer.Tick
+        If _answers.Count = 0 Then _timer.Stop() : Exit Sub
+        Dim lNext = _answers.Peek()
+        Dim lForm As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Visible AndAlso f.GetType() Is lNext.Key)
+        If lForm Is Nothing Then Exit Sub
+        _answers.Dequeue()
+        If TypeOf lForm Is frmMsg Then Seen.Add(CType(lForm, frmMsg).txtMsg.Text)
+        If TypeOf lForm Is frmSure Then Seen.Add(CType(lForm, frmSure).txtMsg.Text)
+        ' Acts after this tick returns, so a dialog that the action opens is answered too.
+        lForm.BeginInvoke(lNext.Value, lForm)
+    End Sub
+
+    ''' <summary>Every answer given was used.</summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+        _timer.Dispose()
+        Assert.Empty(_answers)
+    End Sub
+End Class
+
+Public Module UserActions
+    ''' <summary>Raises a control's event as a user's click (or double-click) does, on whatever tab it stands.</summary>
+    Public Sub Press(ByVal pControl As Control, Optional ByVal psRaise As String = "OnClick")
+        GetType(Control).GetMethod(psRaise, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(pControl, {EventArgs.Empty})
+    End Sub
+End Module
