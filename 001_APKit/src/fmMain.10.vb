@@ -26,7 +26,7 @@ Partial Public Class fmMain
         ' after an error.
         BKEINV = gvInvE_D
         gvInvE_D = ""
-        xSQL = "DRIVER={POSTGRESQL UNICODE};DATABASE=FIBO;SERVER=203.0.113.10;UID=<user>;PORT=5432;PWD=<password>;"
+        xSQL = "DRIVER={POSTGRESQL UNICODE};DATABASE=FIBO;SERVER=" & My.Settings.ServerIP & ";UID=<user>;PORT=5432;PWD=<password>;"
         cnFI = New FitsConnection(xSQL)
         
         ' One output folder per run date; if it cannot be created, files go straight into

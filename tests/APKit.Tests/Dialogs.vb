@@ -1,17 +1,26 @@
 ''' <summary>
-''' Answers the program's modal dialogs as a user would: each answer waits until a dialog of its
-''' type is shown, then acts on it (picks a row, types, presses a button), in the order given.
-''' The text of each frmMsg and frmSure shown is kept in Seen.
+''' Answers the program's modal dialogs as a user would: each answer waits until its dialog is
+''' shown, then acts on it (picks a row, types, presses a button), in the order given. The text
+''' of each frmMsg and frmSure shown, and the title of each MsgBox, is kept in Seen.
 ''' </summary>
 Public Class Dialogs
     Implements IDisposable
 
-    Private ReadOnly _answers As New Queue(Of KeyValuePair(Of Type, Action(Of Form)))
+    Private ReadOnly _answers As New Queue(Of KeyValuePair(Of Func(Of Form, Boolean), Action(Of Form)))
     Private WithEvents _timer As New Timer With {.Interval = 50}
     Public ReadOnly Seen As New List(Of String)
 
     Public Function Answer(Of T As Form)(ByVal pAction As Action(Of T)) As Dialogs
-        _answers.Enqueue(New KeyValuePair(Of Type, Action(Of Form))(GetType(T), Sub(f) pAction(CType(f, T))))
+        Return Answer(Function(f) TypeOf f Is T, Sub(f) pAction(CType(f, T)))
+    End Function
+
+    ''' <summary>A MsgBox, such as ErrorProc's error box, answered with OK.</summary>
+    Public Function AnswerMsgBox() As Dialogs
+        Return Answer(Function(f) f.GetType().Name = "MessageBoxForm", Sub(f) f.DialogResult = DialogResult.OK)
+    End Function
+
+    Private Function Answer(ByVal pIs As Func(Of Form, Boolean), ByVal pAction As Action(Of Form)) As Dialogs
+        _answers.Enqueue(New KeyValuePair(Of Func(Of Form, Boolean), Action(Of Form))(pIs, pAction))
         _timer.Start()
         Return Me
     End Function
@@ -19,11 +28,12 @@ Public Class Dialogs
     Private Sub Tick(sender As Object, e As EventArgs) Handles _timer.Tick
         If _answers.Count = 0 Then _timer.Stop() : Exit Sub
         Dim lNext = _answers.Peek()
-        Dim lForm As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Visible AndAlso f.GetType() Is lNext.Key)
+        Dim lForm As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Visible AndAlso lNext.Key(f))
         If lForm Is Nothing Then Exit Sub
         _answers.Dequeue()
         If TypeOf lForm Is frmMsg Then Seen.Add(CType(lForm, frmMsg).txtMsg.Text)
         If TypeOf lForm Is frmSure Then Seen.Add(CType(lForm, frmSure).txtMsg.Text)
+        If lForm.GetType().Name = "MessageBoxForm" Then Seen.Add(lForm.Text)
         ' Acts after this tick returns, so a dialog that the action opens is answered too.
         lForm.BeginInvoke(lNext.Value, lForm)
     End Sub

@@ -1,0 +1,26 @@
+#!/usr/bin/env bash
+# db.sh start|stop: a throwaway PostgreSQL 15 cluster on 127.0.0.1 (port APKIT_PGPORT, default
+# 54320) standing in for the shop's SQL Server: the logins the program uses (any password is
+# taken), BKSQL and FIBO built from schema.sql, and the other databases cmdCheckDB offers, empty.
+set -euo pipefail
+here=$(cd "$(dirname "$0")" && pwd)
+bin=/usr/lib/postgresql/15/bin
+data=/tmp/apkit-pg
+port=${APKIT_PGPORT:-54320}
+case "${1:-}" in
+start)
+    rm -rf "$data" && install -d -o postgres "$data"
+    su postgres -c "$bin/initdb -D $data -A trust -U postgres -E UTF8" > /dev/null
+    su postgres -c "$bin/pg_ctl -D $data -o '-c listen_addresses=127.0.0.1 -p $port -k /tmp' -l $data/log -w start" > /dev/null
+    psql="$bin/psql -h 127.0.0.1 -p $port -U postgres -v ON_ERROR_STOP=1 -q"
+    $psql -c 'CREATE ROLE idsa SUPERUSER LOGIN' -c 'CREATE ROLE sa SUPERUSER LOGIN' -c 'CREATE ROLE "<user>" SUPERUSER LOGIN'
+    for db in BKSQL FIBO BK35MENU BTR BTRMENU FIBOMENU; do $psql -c "CREATE DATABASE \"$db\""; done
+    for db in BKSQL FIBO; do $psql -d "$db" -f "$here/schema.sql"; done
+    ;;
+stop)
+    su postgres -c "$bin/pg_ctl -D $data -m fast stop" > /dev/null
+    ;;
+*)
+    echo "usage: $0 start|stop" >&2; exit 2
+    ;;
+esac
