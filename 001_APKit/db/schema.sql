@@ -89,10 +89,10 @@ CREATE TABLE InvE (
 
 -- The next number of a NoCode and NoBy, as SQL Server's getNoNext gives it: 1 on first use,
 -- then one more each call; the number string is NoBy and the number (-000 up to 999, 0000 past).
-CREATE FUNCTION getNoNext(pNoCode citext, pNoBy citext, OUT pNoNext integer, OUT pNoNextStr text) AS $$
+CREATE FUNCTION getNoNext(pNoCode text, pNoBy text, OUT pNoNext integer, OUT pNoNextStr text) AS $$
 BEGIN
     UPDATE xxNO SET NoNext = NoNext + 1, UpdDate = localtimestamp
-     WHERE NoCode = pNoCode AND NoBy = pNoBy
+     WHERE NoCode = pNoCode::citext AND NoBy = pNoBy::citext
      RETURNING NoNext - 1 INTO pNoNext;
     IF pNoNext IS NULL THEN
         INSERT INTO xxNO (NoCode, NoBy, NoNext, FileDate, UpdDate) VALUES (pNoCode, pNoBy, 2, localtimestamp, localtimestamp);
