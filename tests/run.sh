@@ -9,9 +9,9 @@ trap 'bash 001_APKit/db/db.sh stop' EXIT
 export ADODB_SERVER=127.0.0.1:${APKIT_PGPORT:-54320}
 runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
 log=$(mktemp)
-MONO_IOMAP=all xvfb-run -a mono "$runner" tests/APKit.Tests/bin/Debug/net48/APKit.Tests.dll -parallel none 2>&1 | tee "$log"
+MONO_IOMAP=all xvfb-run -a mono "$runner" tests/APKit.Tests/bin/Debug/net48/APKit.Tests.dll tests/AxVSPrinter8Lib.Tests/bin/Debug/net48/AxVSPrinter8Lib.Tests.dll -parallel none 2>&1 | tee "$log"
 rc=${PIPESTATUS[0]}
-awk '/Total: [0-9]+, Errors: [0-9]+, Failed: [0-9]+, Skipped: [0-9]+/ {
+awk '/Total: +[0-9]+, Errors: +[0-9]+, Failed: +[0-9]+, Skipped: +[0-9]+/ {
        gsub(/,/, ""); for (i = 1; i <= NF; i++) { if ($i == "Total:") t += $(i+1); if ($i == "Errors:") e += $(i+1); if ($i == "Failed:") f += $(i+1); if ($i == "Skipped:") s += $(i+1) } }
      END { printf "%d passed, %d failed\n", t - e - f - s, e + f }' "$log"
 rm -f "$log"

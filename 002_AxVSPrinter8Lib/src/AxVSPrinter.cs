@@ -8,12 +8,6 @@ namespace AxVSPrinter8Lib {
     /// <summary>
     ///  ActiveX Control         support code. It is strongly recommended that customers do not directly call this class.
     /// </summary>
-    [
-        DesignTimeVisible(true),
-        AxHost.ClsidAttribute("{819f123a-b24a-4eb8-bed1-b5dfc5cb5194}"),
-        DefaultEvent("StartDocEvent"),
-        DefaultProperty("Paragraph")
-            ]
     public partial class AxVSPrinter : AxHost {
         
         private VSPrinter8Lib.IVSPrinter ocx;
@@ -26,20 +20,11 @@ namespace AxVSPrinter8Lib {
         private _IVSPrinterEvents_MouseLinkEventHandler MouseLinkEvent;
         private EventHandler MouseEnterEvent;
         private EventHandler MouseExitEvent;
-        private _IVSPrinterEvents_MouseDownEventHandler MouseDownEvent;
-        private _IVSPrinterEvents_MouseMoveEventHandler MouseMoveEvent;
-        private _IVSPrinterEvents_MouseUpEventHandler MouseUpEvent;
-        private _IVSPrinterEvents_KeyDownEventHandler KeyDownEvent;
-        private _IVSPrinterEvents_KeyPressEventHandler KeyPressEvent;
-        private _IVSPrinterEvents_KeyUpEventHandler KeyUpEvent;
-        private EventHandler ClickEvent;
         private EventHandler DblClickEvent;
-        private EventHandler StartDocEvent;
         private EventHandler FirstPosPageEvent;
         private EventHandler PostPageEvent;
         private EventHandler LastKeepPageEvent;
         private EventHandler MarginsChangedEvent;
-        private EventHandler EndDocEvent;
         private EventHandler LayoutCompleteEvent;
         private _IVSPrinterEvents_SavingDocEventHandler SavingDocEvent;
         private _IVSPrinterEvents_LoadingDocEventHandler LoadingDocEvent;
@@ -53,6 +38,39 @@ namespace AxVSPrinter8Lib {
         private _IVSPrinterEvents_BeforeUserPageEventHandler BeforeUserPageEvent;
         private EventHandler UserPageEvent;
         private _IVSPrinterEvents_BeforeUserScrollEventHandler BeforeUserScrollEvent;
+        private EventHandler a;
+        private _IVSPrinterEvents_BeforeTableCellEventHandler b;
+        private _IVSPrinterEvents_AfterTableCellEventHandler c;
+        private _IVSPrinterEvents_LayoutThumbnailsEventHandler d;
+        private _IVSPrinterEvents_MouseLinkEventHandler f;
+        private EventHandler g;
+        private EventHandler h;
+        private _IVSPrinterEvents_MouseDownEventHandler j;
+        private _IVSPrinterEvents_MouseMoveEventHandler k;
+        private _IVSPrinterEvents_MouseUpEventHandler l;
+        private _IVSPrinterEvents_KeyDownEventHandler m;
+        private _IVSPrinterEvents_KeyPressEventHandler n;
+        private _IVSPrinterEvents_KeyUpEventHandler o;
+        private EventHandler p;
+        private EventHandler q;
+        private EventHandler r;
+        private EventHandler s;
+        private EventHandler t;
+        private EventHandler u;
+        private EventHandler v;
+        private EventHandler w;
+        private _IVSPrinterEvents_SavingDocEventHandler z;
+        private _IVSPrinterEvents_LoadingDocEventHandler aa;
+        private EventHandler ab;
+        private EventHandler ac;
+        private EventHandler ad;
+        private EventHandler ae;
+        private _IVSPrinterEvents_ReadyStateChangeEventHandler af;
+        private _IVSPrinterEvents_BeforeUserZoomEventHandler ag;
+        private EventHandler ah;
+        private _IVSPrinterEvents_BeforeUserPageEventHandler ai;
+        private EventHandler aj;
+        private _IVSPrinterEvents_BeforeUserScrollEventHandler ak;
 
         /// <summary>
         ///  Create a new instance of the AxVSPrinter class.
