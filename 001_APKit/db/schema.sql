@@ -51,7 +51,16 @@ CREATE TABLE OrderH (
 CREATE TABLE OrderI (
     RNo        serial PRIMARY KEY,
     OrderPID   citext,
+    OrderTime  timestamp,
+    ListNo     integer,
     RefCheckNo citext,
+    RefKPType  citext,
+    ItemName   citext,
+    ItemType   citext,
+    PriceCap   citext,
+    Price      numeric(12, 2),
+    Qty        numeric(12, 2),
+    Amt        numeric(12, 2),
     OrderDate  timestamp,
     OPDate     timestamp
 );
@@ -60,6 +69,8 @@ CREATE TABLE OCheck (
     RNo       serial PRIMARY KEY,
     CheckNo   citext,
     CheckDate timestamp,
+    PayType   citext,
+    Discount  numeric(12, 2),
     OPDate    timestamp
 );
 
@@ -69,6 +80,7 @@ CREATE TABLE Invoice (
     InvDate  timestamp,
     CheckNo  citext,
     POSID    citext,
+    StoreID  citext,
     BNo      citext,
     InvAmt   numeric(12, 2),
     Remark   citext,
@@ -80,10 +92,14 @@ CREATE TABLE Invoice (
 
 CREATE TABLE InvE (
     RNo      serial PRIMARY KEY,
+    StoreID  citext,
+    POSID    citext,
+    OPDate   timestamp,
     InvNo    citext,
     ListNo   integer,
     LineType citext,
     LineText citext,
+    Remark   citext,
     FileDate timestamp
 );
 

@@ -297,7 +297,7 @@ ErrorHandler:
 
     End Function
 
-    Private Sub cmdFixInvE_TALBEMEX_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdFixInvE_TALBEMEX.Click
+    Private Sub cmdFixInvE_TALBEMEX_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdFixInvE_RPSC.Click
         '重新計算電子發票資料
         On Error GoTo ErrorHandler
         Dim lnNTAmt As Decimal
@@ -348,7 +348,7 @@ ErrorHandler:
         Dim lnFirstRow As Integer
         ' The button is hidden while DoEvents runs, so the screen cannot be started twice.
         ' ProgramExit shows it again.
-        cmdFixInvE_TALBEMEX.Visible = False
+        cmdFixInvE_RPSC.Visible = False
         Me.Cursor = Cursors.WaitCursor
         DoEvents()
 
@@ -456,7 +456,7 @@ ProgramExit:
         On Error Resume Next
         gvInvE_D = saveInvE
         SW.Close()
-        cmdFixInvE_TALBEMEX.Visible = True
+        cmdFixInvE_RPSC.Visible = True
         Me.Cursor = Cursors.Default
         DoEvents()
         Exit Sub

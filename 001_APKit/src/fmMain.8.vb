@@ -253,6 +253,7 @@ Partial Public Class fmMain
             cAmt = ValFS(rsItem!Amt & "")
 
             If gvCustApp = "TALBEMEX" Then
+                sKPValue = ""
                 poFC.GetCodeDscp("KPType", sKPType, sKPValue)
 
                 If sKPValue <> "" Then sItemName = sKPValue
