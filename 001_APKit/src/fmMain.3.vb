@@ -109,7 +109,7 @@ Partial Public Class fmMain
 
 ExitHand:
         On Error Resume Next
-        Return lsRet
+        Return lsMsg
 
 ErrorHand:
         ErrorProc("CheckPOSPrinter")

@@ -150,7 +150,7 @@ ErrProc:
             asRow = Split(msTemp, ",")
             '=1：使用者0,key1,Value2 ，正式
             '=4：使用者0,key1,計算機2,Value3
-            If asRow.Length >= 3 Then
+            If asRow.Length >= 4 Then
 
                 ' Rows whose first field is SYS are never restored.
                 If asRow(0) = "SYS" Then
@@ -164,9 +164,7 @@ ErrProc:
                 asRow(2))
 
                 On Error GoTo ErrProc
-                ' A row with exactly three fields raises here on asRow(3), which ends the load
-                ' with False after earlier rows are already saved. Fields past the fourth are
-                ' dropped, so a value containing a comma is cut short.
+                ' Fields past the fourth are dropped, so a value containing a comma is cut short.
                 SaveSetting(CStr(asRow(0) & ""), _
                 CStr(asRow(1) & ""), _
                 CStr(asRow(2) & ""), _

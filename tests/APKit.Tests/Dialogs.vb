@@ -19,6 +19,15 @@ Public Class Dialogs
         Return Answer(Function(f) f.GetType().Name = "MessageBoxForm", Sub(f) f.DialogResult = DialogResult.OK)
     End Function
 
+    ''' <summary>A folder dialog (Mono's FolderBrowserDialog form): the folder is taken as picked and OK given.</summary>
+    Public Function AnswerFolder(ByVal psFolder As String) As Dialogs
+        Return Answer(Function(f) f.GetType().Name = "DialogForm", Sub(f)
+                                                                       Dim lDialog As Object = f.GetType().GetField("owner", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(f)
+                                                                       lDialog.GetType().GetField("selectedPath", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).SetValue(lDialog, psFolder)
+                                                                       f.DialogResult = DialogResult.OK
+                                                                   End Sub)
+    End Function
+
     Private Function Answer(ByVal pIs As Func(Of Form, Boolean), ByVal pAction As Action(Of Form)) As Dialogs
         _answers.Enqueue(New KeyValuePair(Of Func(Of Form, Boolean), Action(Of Form))(pIs, pAction))
         _timer.Start()
@@ -48,6 +57,6 @@ End Class
 Public Module UserActions
     ''' <summary>Raises a control's event as a user's click (or double-click) does, on whatever tab it stands.</summary>
     Public Sub Press(ByVal pControl As Control, Optional ByVal psRaise As String = "OnClick")
-        GetType(Control).GetMethod(psRaise, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(pControl, {EventArgs.Empty})
+        pControl.GetType().GetMethod(psRaise, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(pControl, {EventArgs.Empty})
     End Sub
 End Module
