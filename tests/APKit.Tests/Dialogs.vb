@@ -28,6 +28,15 @@ Public Class Dialogs
                                                                    End Sub)
     End Function
 
+    ''' <summary>A file dialog (Mono's OpenFileDialog form): the file name is typed and Open pressed.</summary>
+    Public Function AnswerFile(ByVal psFile As String) As Dialogs
+        Return Answer(Function(f) f.GetType().Name = "DialogForm", Sub(f)
+                                                                       Dim lDialog As Object = f.GetType().GetField("owner", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(f)
+                                                                       CType(GetType(FileDialog).GetField("fileNameComboBox", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(lDialog), ComboBox).Text = psFile
+                                                                       CType(f.AcceptButton, Button).PerformClick()
+                                                                   End Sub)
+    End Function
+
     Private Function Answer(ByVal pIs As Func(Of Form, Boolean), ByVal pAction As Action(Of Form)) As Dialogs
         _answers.Enqueue(New KeyValuePair(Of Func(Of Form, Boolean), Action(Of Form))(pIs, pAction))
         _timer.Start()

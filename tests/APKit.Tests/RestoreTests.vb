@@ -175,4 +175,72 @@ Public Class RestoreTests
         End Using
         Assert.Equal("COM2", GetSetting("BK3", "IP", "InvPrintPort"))
     End Sub
+
+    <Fact>
+    Public Sub RestoreRegLoadsThePickedRegFileAfterShowingItsAge()
+        LayOutOldDisk("BK3,SYS,POSID,POS07")
+        Using lMain As New fmMain, lDialogs As New Dialogs
+            lDialogs.AnswerFile(Path.Combine(OldC, "BK35", "Reg_POS01.txt")).Answer(Of frmSure)(Sub(f) f.cmdOK.PerformClick())
+            Press(lMain.cmdRestoreReg)
+            Assert.EndsWith("修改日期: 0天前" & vbCrLf & "確定要使用此檔案復原嗎?", lDialogs.Seen(0))
+        End Using
+        Assert.Equal("POS07", GetSetting("BK3", "SYS", "POSID"))
+    End Sub
+
+    ''' <summary>Found on the old disk's D:, the workstation's Reg file is loaded and its database read.</summary>
+    <Fact>
+    Public Sub RecoverWSLoadsTheWorkstationsRegFileAndReadsTheHostsDatabase()
+        Run("BKSQL", "TRUNCATE xxPARAM, Invoice")
+        LayOutOldDisk()
+        Directory.CreateDirectory(Path.Combine(OldC, "BK35_SD"))
+        Directory.CreateDirectory(Path.Combine(OldD, "BK35_SD"))
+        File.WriteAllLines(Path.Combine(OldD, "BK35_SD", "Reg_WS01.txt"), {"BK3,SYS,POSID,WS01", "BK3,SYS,InvE,N"})
+        Using lMain As New fmMain, lDialogs As New Dialogs
+            lMain.cboUsbDiskC.Text = OldC
+            lMain.cboUsbDiskD.Text = OldD
+            lDialogs.Answer(Of frmANumKey)(Sub(f) f.cmdOK.PerformClick()) _
+                    .Answer(Of frmSelect)(Sub(f)
+                                              f.fgList.Row = 1
+                                              f.cmdOK.PerformClick()
+                                          End Sub) _
+                    .Answer(Of frmSure)(Sub(f) f.cmdOK.PerformClick()) _
+                    .Answer(Of frmSure)(Sub(f) f.cmdOK.PerformClick()) _
+                    .Answer(Of frmMsg)(Sub(f) f.cmdExit.PerformClick()) _
+                    .Answer(Of frmMsg)(Sub(f) f.cmdExit.PerformClick())
+            Press(lMain.cmdRecoverWS)
+
+            Assert.EndsWith("原機電腦名稱:WS01" & vbCrLf & "確定轉入?", lDialogs.Seen(0))
+            Assert.Contains("02. 本機設定還原完成", lMain.txtP1.Text)
+            Assert.Contains("03. 請自行復原發票設定", lMain.txtP1.Text)
+            Assert.Equal("作業完成.", lDialogs.Seen.Last())
+        End Using
+        Assert.Equal("WS01", GetSetting("BK3", "SYS", "POSID"))
+    End Sub
+
+    ''' <summary>The database files are found and measured; the copy stops at the free space of C:, a drive this machine lacks.</summary>
+    <Fact>
+    Public Sub RestoreDBMeasuresTheDatabaseFilesBeforeTheCopy()
+        LayOutOldDisk()
+        Dim lsData As String = Path.Combine(OldC, "BK35", "SQLData")
+        Directory.CreateDirectory(lsData)
+        For Each lsName As String In {"BK35MENU.MDF", "BKSQL.MDF", "BK35MENU.LDF", "BKSQL.LDF"}
+            File.WriteAllBytes(Path.Combine(lsData, lsName), New Byte(1024 * 1024 - 1) {})
+        Next
+        Using lMain As New fmMain, lDialogs As New Dialogs
+            lDialogs.AnswerFolder(lsData).Answer(Of frmMsg)(Sub(f) f.cmdExit.PerformClick())
+            Press(lMain.cmdRestoreDB)
+            Assert.Contains("找到資料夾:" & lsData & vbCrLf & "DB檔案大小:4MB" & vbCrLf & "C槽剩餘空間不足,無法複製舊SQL到C槽", lMain.txtP1.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CopyEXEFindsTheOldProgramFolderAndStopsWithoutTheNewOne()
+        LayOutOldDisk()
+        Directory.CreateDirectory(Path.Combine(OldC, "BK35", "EXE"))
+        Using lMain As New fmMain
+            lMain.cboUsbDiskC.Text = OldC
+            Press(lMain.cmdCopyEXE)
+            Assert.EndsWith("沒有找到新POS機的C:\BK35\EXE" & vbCrLf, lMain.txtP1.Text)
+        End Using
+    End Sub
 End Class
