@@ -748,7 +748,7 @@ e0:
     Private Sub cmdInstallJRE_Click(sender As System.Object, e As System.EventArgs) Handles cmdInstallJRE.Click
         On Error GoTo e0
 
-        Dim sUrl As String = "http://203.0.113.10/download/電子發票安裝/"
+        Dim sUrl As String = "http://" & My.Settings.ServerIP & "/download/電子發票安裝/"
         System.Diagnostics.Process.Start(sUrl)
 
 Ex:
