@@ -20,6 +20,8 @@ init)
     for db in BKSQL FIBO; do $psql -d "$db" -f "$here/schema.sql"; done
     ;;
 start)
+    # A stop still under way (its postmaster.pid not yet gone) is waited for, up to 10 seconds.
+    for i in $(seq 50); do [ -f "$data/postmaster.pid" ] || break; sleep 0.2; done
     su postgres -c "$bin/pg_ctl -D $data -o '-c listen_addresses=127.0.0.1 -p $port -k /tmp' -l $data/log -w start" > /dev/null
     ;;
 stop)
