@@ -3,12 +3,10 @@
 set -uo pipefail
 cd "$(dirname "$0")/.."
 dotnet build APKit.sln -nologo -v quiet || exit 1
-sh stubs/registry/seed-registry.sh
-bash 001_APKit/db/db.sh init || exit 1
-trap 'bash 001_APKit/db/db.sh stop' EXIT
-export ADODB_SERVER=127.0.0.1:${APKIT_PGPORT:-54320}
-export PATH="$PWD/stubs/host:$PATH"
-runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
+. ./servers.sh
+# The runner is copied beside the tests, so the program's folder (App.Path) is theirs.
+cp ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/* tests/APKit.Tests/bin/Debug/net48/
+runner=tests/APKit.Tests/bin/Debug/net48/xunit.console.exe
 log=$(mktemp)
 MONO_IOMAP=all xvfb-run -a mono "$runner" tests/APKit.Tests/bin/Debug/net48/APKit.Tests.dll tests/AxVSPrinter8Lib.Tests/bin/Debug/net48/AxVSPrinter8Lib.Tests.dll -parallel none 2>&1 | tee "$log"
 rc=${PIPESTATUS[0]}

@@ -72,7 +72,7 @@ Module bmFitsFTP
     Public Const MAX_PATH As Integer = 260
     Public Const NO_ERROR As Integer = 0
 
-    Declare Function InternetOpen Lib "wininet.dll" Alias "InternetOpenA" (ByVal sAgent As String, ByVal lAccessType As Integer, ByVal sProxyName As String, ByVal sProxyBypass As String, ByVal lFlags As Integer) As Integer
+    Declare Function InternetOpen Lib "wininet.dll" Alias "InternetOpenA" (<Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPStr)> ByVal sAgent As String, ByVal lAccessType As Integer, <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPStr)> ByVal sProxyName As String, <Runtime.InteropServices.MarshalAs(Runtime.InteropServices.UnmanagedType.LPStr)> ByVal sProxyBypass As String, ByVal lFlags As Integer) As Integer
     Declare Function InternetConnect Lib "wininet.dll" Alias "InternetConnectA" (ByVal hInternetSession As Integer, ByVal sServerName As String, ByVal nServerPort As Integer, ByVal sUsername As String, ByVal sPassword As String, ByVal lService As Integer, ByVal lFlags As Integer, ByVal lContext As Integer) As Integer
     Declare Function InternetCloseHandle Lib "wininet.dll" (ByVal hInet As Integer) As Integer
     Declare Function FtpSetCurrentDirectory Lib "wininet.dll" Alias "FtpSetCurrentDirectoryA" (ByVal hFtpSession As Integer, ByVal lpszDirectory As String) As Boolean
@@ -314,8 +314,8 @@ L1:     ErrorProc("AP7UpdateProg")
 
         '連線到FTP, 主從IP
         Dim ls1stIp, ls2ndIP As String
-        ls1stIp = "203.0.113.10"
-        ls2ndIP = "203.0.113.10"
+        ls1stIp = My.Settings.ServerIP
+        ls2ndIP = My.Settings.ServerIP
         hFtpSession = InternetConnect(hInet, ls1stIp, INTERNET_INVALID_PORT_NUMBER, "store", "<STORE_FTP_PASSWORD>", INTERNET_SERVICE_FTP, INTERNET_FLAG_PASSIVE, 0)
         If hFtpSession <= 0 Then
             '再連線到IP
@@ -387,8 +387,8 @@ L1:     ErrorProc("FTPUpdateProg")
         lsFtpUser = "download"
         lsFtpPwd = "<DOWNLOAD_FTP_PASSWORD>"
         Dim ls1stIp, ls2ndIP As String
-        ls1stIp = "203.0.113.10"
-        ls2ndIP = "203.0.113.10"
+        ls1stIp = My.Settings.ServerIP
+        ls2ndIP = My.Settings.ServerIP
         hFtpSession = InternetConnect(hInet, ls1stIp, INTERNET_INVALID_PORT_NUMBER, lsFtpUser, lsFtpPwd, INTERNET_SERVICE_FTP, INTERNET_FLAG_PASSIVE, 0)
         If hFtpSession <= 0 Then
             '再連線到IP

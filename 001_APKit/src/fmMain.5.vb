@@ -100,7 +100,7 @@ L1:
         txtP0.AppendText("==================================")
         txtP0.AppendText(ControlChars.NewLine)
         Dim oClnt As New TcpClient
-        If Not SockConnect(oClnt, "203.0.113.10", "3501", 3, 5) Then
+        If Not SockConnect(oClnt, My.Settings.ServerIP, "3501", 3, 5) Then
             txtP0.AppendText("Connect DrataTec " & _T("失敗", ""))
             txtP0.AppendText(ControlChars.NewLine)
         Else

@@ -1,6 +1,11 @@
 ''' <summary>The first tab's jobs: they run to the Windows program they start, a stand-in here (stubs/host on PATH).</summary>
 Public Class SystemJobTests
     Private Const BKSQL As String = "Provider=SQLOLEDB.1;User ID=idsa;Initial Catalog=BKSQL;Data Source=(local)"
+
+    ''' <summary>The vendor's server address the jobs read points at this machine.</summary>
+    Public Sub New()
+        APKit.My.Settings("ServerIP") = "127.0.0.1"
+    End Sub
     Private Shared ReadOnly HostLog As String = If(Environment.GetEnvironmentVariable("APKIT_HOST_LOG"), "/tmp/apkit-host.log")
 
     Private Shared Function ServerUp() As Boolean

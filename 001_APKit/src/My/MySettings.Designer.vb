@@ -46,15 +46,12 @@ Namespace My
         End Property
 
         ''' <summary>The address of the vendor's servers (FIBO database, FTP, connection test); runs and tests here set 127.0.0.1.</summary>
-        <Global.System.Configuration.UserScopedSettingAttribute(), _
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(), _
          Global.System.Configuration.DefaultSettingValueAttribute("203.0.113.10")> _
-        Public Property ServerIP() As String
+        Public ReadOnly Property ServerIP() As String
             Get
                 Return CType(Me("ServerIP"), String)
             End Get
-            Set(ByVal value As String)
-                Me("ServerIP") = value
-            End Set
         End Property
     End Class
 
