@@ -64,6 +64,21 @@ Public Class Dialogs
 End Class
 
 Public Module UserActions
+    ''' <summary>
+    ''' IsProcessRunning stops with an error box when a process exits while it reads the process list
+    ''' (a database backend closing after the last test, say): the jobs that use it are started once
+    ''' the list holds still.
+    ''' </summary>
+    Public Sub WaitForSteadyProcesses()
+        Dim liLast As Integer() = {}
+        For liTry As Integer = 1 To 50
+            Dim liNow As Integer() = Process.GetProcesses().Select(Function(p) p.Id).OrderBy(Function(i) i).ToArray()
+            If liNow.SequenceEqual(liLast) Then Exit Sub
+            liLast = liNow
+            Threading.Thread.Sleep(200)
+        Next
+    End Sub
+
     ''' <summary>Raises a control's event as a user's click (or double-click) does, on whatever tab it stands.</summary>
     Public Sub Press(ByVal pControl As Control, Optional ByVal psRaise As String = "OnClick")
         pControl.GetType().GetMethod(psRaise, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(pControl, {EventArgs.Empty})

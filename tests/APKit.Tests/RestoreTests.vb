@@ -28,6 +28,7 @@ Public Class RestoreTests
                     .Answer(Of frmMsg)(Sub(f) f.cmdExit.PerformClick()) _
                     .Answer(Of frmMsg)(Sub(f) f.cmdExit.PerformClick()) _
                     .Answer(Of frmMsg)(Sub(f) f.cmdExit.PerformClick())
+            WaitForSteadyProcesses()
             Press(lMain.cmdRecoverPOS)
 
             Assert.Equal("作業完成.", lDialogs.Seen.Last())
@@ -50,6 +51,7 @@ Public Class RestoreTests
             lMain.cboUsbDiskC.Text = OldC
             lDialogs.Answer(Of frmSure)(Sub(f) f.cmdOK.PerformClick()) _
                     .Answer(Of frmMsg)(Sub(f) f.cmdExit.PerformClick())
+            WaitForSteadyProcesses()
             Press(lMain.cmdRecoverPOS)
             lPOS.Kill()
 
@@ -207,6 +209,7 @@ Public Class RestoreTests
                     .Answer(Of frmSure)(Sub(f) f.cmdOK.PerformClick()) _
                     .Answer(Of frmMsg)(Sub(f) f.cmdExit.PerformClick()) _
                     .Answer(Of frmMsg)(Sub(f) f.cmdExit.PerformClick())
+            WaitForSteadyProcesses()
             Press(lMain.cmdRecoverWS)
 
             Assert.EndsWith("原機電腦名稱:WS01" & vbCrLf & "確定轉入?", lDialogs.Seen(0))

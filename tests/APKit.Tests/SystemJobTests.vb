@@ -80,6 +80,7 @@ Public Class SystemJobTests
             Press(lMain.cmdCheckDB)
             Press(lMain.cmdRepairDB)
             Press(lMain.cmdAttachDB)
+            WaitForSteadyProcesses()
             Press(lMain.cmdDetachDB)
         End Using
         Assert.Equal({"USE master; ", "GO ", "DBCC CHECKDB ('BK35MENU');", "GO "}, Script("CheckDB.sql"))
@@ -98,6 +99,7 @@ Public Class SystemJobTests
         File.Copy("/bin/sleep", lsProgram, True)
         Using lPOS As Process = Process.Start(lsProgram, "60"), lMain As New fmMain, lDialogs As New Dialogs
             lDialogs.Answer(Of frmMsg)(Sub(f) f.cmdExit.PerformClick())
+            WaitForSteadyProcesses()
             Press(lMain.cmdDetachDB)
             lPOS.Kill()
             Assert.Equal("請先關閉程式:BKClient" & vbCrLf, lMain.txtP0.Text)
