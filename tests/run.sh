@@ -5,7 +5,7 @@ cd "$(dirname "$0")/.."
 dotnet build APKit.sln -nologo -v quiet || exit 1
 . ./servers.sh
 # The runner is copied beside the tests, so the program's folder (App.Path) is theirs.
-cp ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/* tests/APKit.Tests/bin/Debug/net48/
+cp ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/*.* tests/APKit.Tests/bin/Debug/net48/
 runner=tests/APKit.Tests/bin/Debug/net48/xunit.console.exe
 log=$(mktemp)
 MONO_IOMAP=all timeout 1200 xvfb-run -a mono "$runner" tests/APKit.Tests/bin/Debug/net48/APKit.Tests.dll tests/AxVSPrinter8Lib.Tests/bin/Debug/net48/AxVSPrinter8Lib.Tests.dll -parallel none 2>&1 | tee "$log"

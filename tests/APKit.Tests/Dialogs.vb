@@ -7,8 +7,9 @@ Public Class Dialogs
     Implements IDisposable
 
     Private ReadOnly _answers As New Queue(Of KeyValuePair(Of Func(Of Form, Boolean), Action(Of Form)))
-    Private WithEvents _timer As New Timer With {.Interval = 50}
+    Private WithEvents _timer As New Timer With {.Interval = 50, .Enabled = True}
     Public ReadOnly Seen As New List(Of String)
+    Public ReadOnly Unexpected As New List(Of String)
 
     Public Function Answer(Of T As Form)(ByVal pAction As Action(Of T)) As Dialogs
         Return Answer(Function(f) TypeOf f Is T, Sub(f) pAction(CType(f, T)))
@@ -44,10 +45,18 @@ Public Class Dialogs
     End Function
 
     Private Sub Tick(sender As Object, e As EventArgs) Handles _timer.Tick
-        If _answers.Count = 0 Then _timer.Stop() : Exit Sub
+        Dim lForm As Form = Nothing
+        If _answers.Count > 0 Then lForm = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Visible AndAlso _answers.Peek().Key(f))
+        If lForm Is Nothing Then
+            ' An error box no answer waits for is closed and kept, so the test fails rather than hangs.
+            Dim lBox As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Visible AndAlso f.GetType().Name = "MessageBoxForm")
+            If lBox IsNot Nothing Then
+                Unexpected.Add(lBox.Text)
+                lBox.BeginInvoke(New Action(Sub() lBox.DialogResult = DialogResult.OK))
+            End If
+            Exit Sub
+        End If
         Dim lNext = _answers.Peek()
-        Dim lForm As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Visible AndAlso lNext.Key(f))
-        If lForm Is Nothing Then Exit Sub
         _answers.Dequeue()
         If TypeOf lForm Is frmMsg Then Seen.Add(CType(lForm, frmMsg).txtMsg.Text)
         If TypeOf lForm Is frmSure Then Seen.Add(CType(lForm, frmSure).txtMsg.Text)
@@ -56,20 +65,23 @@ Public Class Dialogs
         lForm.BeginInvoke(lNext.Value, lForm)
     End Sub
 
-    ''' <summary>Every answer given was used.</summary>
+    ''' <summary>Every answer given was used, and no error box came unasked.</summary>
     Public Sub Dispose() Implements IDisposable.Dispose
         _timer.Dispose()
         Assert.Empty(_answers)
+        Assert.Empty(Unexpected)
     End Sub
 End Class
 
 Public Module UserActions
     ''' <summary>
     ''' IsProcessRunning stops with an error box when a process exits while it reads the process list
-    ''' (a database backend closing after the last test, say): the jobs that use it are started once
-    ''' the list holds still.
+    ''' (the database backend of a connection an earlier test left to the collector, say): the jobs
+    ''' that use it are started once such connections are collected and the list holds still.
     ''' </summary>
     Public Sub WaitForSteadyProcesses()
+        GC.Collect()
+        GC.WaitForPendingFinalizers()
         Dim liLast As Integer() = {}
         For liTry As Integer = 1 To 50
             Dim liNow As Integer() = Process.GetProcesses().Select(Function(p) p.Id).OrderBy(Function(i) i).ToArray()

@@ -54,6 +54,7 @@ Public Class RestoreTests
             WaitForSteadyProcesses()
             Press(lMain.cmdRecoverPOS)
             lPOS.Kill()
+            lPOS.WaitForExit()
 
             Assert.Equal("請先關閉所有開啟程式,再進行作業", lDialogs.Seen.Last())
             Assert.Contains("請先關閉程式:AutoFits", lMain.txtP1.Text)

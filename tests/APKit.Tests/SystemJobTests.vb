@@ -102,6 +102,7 @@ Public Class SystemJobTests
             WaitForSteadyProcesses()
             Press(lMain.cmdDetachDB)
             lPOS.Kill()
+            lPOS.WaitForExit()
             Assert.Equal("請先關閉程式:BKClient" & vbCrLf, lMain.txtP0.Text)
         End Using
         Assert.False(File.Exists(Path.Combine(App.Path, "DetachDB.sql")))
