@@ -191,7 +191,7 @@ Partial Public Class fmMain
             End Using
             ' Four random bytes reduced mod 9999 give 0 to 9998, padded to four digits, e.g. 123
             ' becomes "0123".
-            puInvExt.RandomCode = Format(BitConverter.ToUInt32(abRnd, 0) Mod 9999UI, "0000")
+            puInvExt.RandomCode = Strings.Format(BitConverter.ToUInt32(abRnd, 0) Mod 9999UI, "0000")
             cInvE.LineType = "Random"
             cInvE.LineText = puInvExt.RandomCode
             If cInvE.AddNew(poFC) = False Then
