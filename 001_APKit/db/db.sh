@@ -13,7 +13,7 @@ init)
     "$0" stop 2> /dev/null || true
     rm -rf "$data" && install -d -o postgres "$data"
     su postgres -c "$bin/initdb -D $data -A trust -U postgres -E UTF8" > /dev/null
-    su postgres -c "$bin/pg_ctl -D $data -o '-c listen_addresses=127.0.0.1 -p $port -k /tmp' -l $data/log -w start" > /dev/null
+    "$0" start
     psql="$bin/psql -h 127.0.0.1 -p $port -U postgres -v ON_ERROR_STOP=1 -q"
     $psql -c 'CREATE ROLE idsa SUPERUSER LOGIN' -c 'CREATE ROLE sa SUPERUSER LOGIN' -c 'CREATE ROLE "<user>" SUPERUSER LOGIN'
     for db in BKSQL FIBO BK35MENU BTR BTRMENU FIBOMENU; do $psql -c "CREATE DATABASE \"$db\""; done
