@@ -4,8 +4,8 @@ Option Explicit On
 
 ''' <summary>
 ''' Touch keyboard dialog. Each Show function opens it modally and returns True only when the user
-''' confirms. OK and Exit hide the form instead of closing it, so ShowDialog returns while the
-''' instance and its text stay available to the caller.
+''' confirms. OK and Exit set DialogResult, which ends ShowDialog and hides the form without
+''' disposing it, so the instance and its text stay available to the caller.
 ''' </summary>
 Public Class frmANumKey
     Private msDefault As String = ""
@@ -86,7 +86,7 @@ L1:
         On Error Resume Next
         mbInputOK = False
         txtKey.Focus()
-        Me.Hide()
+        Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
     End Sub
 
     Private Sub cmdClear_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdClear.Click
@@ -170,7 +170,7 @@ L1:
         On Error Resume Next
         mbInputOK = True
         txtKey.Focus()
-        Me.Hide()
+        Me.DialogResult = System.Windows.Forms.DialogResult.OK
     End Sub
 
     ' ---------------------------------------------------------------

@@ -337,8 +337,8 @@ ErrorHandler:
             _selectKey = _grid(liRow, _selectName)
             Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Else
-            ' Hiding a modal dialog ends ShowDialog; callers that check mvCancel see the pick.
-            Me.Hide()
+            ' Setting DialogResult ends ShowDialog; callers that check mvCancel see the pick.
+            Me.DialogResult = System.Windows.Forms.DialogResult.OK
         End If
 
         Exit Sub
@@ -349,7 +349,7 @@ ErrorHandler:
     Private Sub cmdExit_Click(sender As System.Object, e As System.EventArgs) Handles cmdExit.Click
         PickCode = ""
         PickDscp = ""
-        Me.Hide()
+        Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
     End Sub
 
     Public Sub ShowList(ByVal pData As List(Of String), ByVal psFieldTiltes As String, Optional ByVal psTitle As String = "")

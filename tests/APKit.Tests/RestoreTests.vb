@@ -17,6 +17,7 @@ Public Class RestoreTests
         SaveSetting("BK35", "Old", "Key", "gone")
         LayOutOldDisk("BK3,SYS,POSID,POS01", "BK3,SYS,InvE,N", "AP7,KP,CPrinter,NoSuchPrinter", "SYS,A,B,C", "BK3,ABC,Only3")
         Using lMain As New fmMain, lDialogs As New Dialogs
+            lMain.Show()
             lMain.cboUsbDiskC.Text = OldC
             lMain.cboUsbDiskD.Text = OldD
             lDialogs.Answer(Of frmSure)(Sub(f) f.cmdOK.PerformClick()) _
@@ -37,6 +38,7 @@ Public Class RestoreTests
             Assert.Contains("店代號: S01", lMain.txtP1.Text)
             Assert.Contains("03.原機不印發票", lMain.txtP1.Text)
             Assert.Contains("需要安裝出單機:NoSuchPrinter" & vbCrLf & "POS出單機檢查完成.", lMain.txtP1.Text)
+            Assert.True(lMain.Enabled)
         End Using
         Assert.Equal("POS01", GetSetting("BK3", "SYS", "POSID"))
         Assert.Equal("", GetSetting("BK35", "Old", "Key"))
@@ -163,6 +165,7 @@ Public Class RestoreTests
         Run("BKSQL", "TRUNCATE xxPARAM")
         Run("BKSQL", "INSERT INTO xxPARAM (ParamID, ParamValue) VALUES ('InvHead1', 'no:87654321')")
         Using lMain As New fmMain, lDialogs As New Dialogs
+            lMain.Show()
             lDialogs.Answer(Of frmSure)(Sub(f) f.cmdOK.PerformClick()) _
                     .Answer(Of frmCombo)(Sub(f)
                                              f.fgCode.Row = 3
@@ -175,6 +178,7 @@ Public Class RestoreTests
             Press(lMain.cmdRestoreInvE)
 
             Assert.Equal("還原的資料統編為:12345678" & vbCrLf & "與參數檔設定不符合:87654321" & vbCrLf & ", 請檢查.", lDialogs.Seen.Last())
+            Assert.True(lMain.Enabled)
         End Using
         Assert.Equal("COM2", GetSetting("BK3", "IP", "InvPrintPort"))
     End Sub
@@ -199,6 +203,7 @@ Public Class RestoreTests
         Directory.CreateDirectory(Path.Combine(OldD, "BK35_SD"))
         File.WriteAllLines(Path.Combine(OldD, "BK35_SD", "Reg_WS01.txt"), {"BK3,SYS,POSID,WS01", "BK3,SYS,InvE,N"})
         Using lMain As New fmMain, lDialogs As New Dialogs
+            lMain.Show()
             lMain.cboUsbDiskC.Text = OldC
             lMain.cboUsbDiskD.Text = OldD
             lDialogs.Answer(Of frmANumKey)(Sub(f) f.cmdOK.PerformClick()) _
@@ -217,6 +222,7 @@ Public Class RestoreTests
             Assert.Contains("02. 本機設定還原完成", lMain.txtP1.Text)
             Assert.Contains("03. 請自行復原發票設定", lMain.txtP1.Text)
             Assert.Equal("作業完成.", lDialogs.Seen.Last())
+            Assert.True(lMain.Enabled)
         End Using
         Assert.Equal("WS01", GetSetting("BK3", "SYS", "POSID"))
     End Sub
