@@ -8,7 +8,8 @@ dotnet build APKit.sln -nologo -v quiet || exit 1
 cp ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/*.* tests/APKit.Tests/bin/Debug/net48/
 runner=tests/APKit.Tests/bin/Debug/net48/xunit.console.exe
 log=$(mktemp)
-MONO_IOMAP=all timeout 1200 xvfb-run -a mono "$runner" tests/APKit.Tests/bin/Debug/net48/APKit.Tests.dll tests/AxVSPrinter8Lib.Tests/bin/Debug/net48/AxVSPrinter8Lib.Tests.dll -parallel none 2>&1 | tee "$log"
+# -noappdomain: under Mono, unloading a test app domain can hang the runner.
+MONO_IOMAP=all timeout 1200 xvfb-run -a mono "$runner" tests/APKit.Tests/bin/Debug/net48/APKit.Tests.dll tests/AxVSPrinter8Lib.Tests/bin/Debug/net48/AxVSPrinter8Lib.Tests.dll -parallel none -noappdomain 2>&1 | tee "$log"
 rc=${PIPESTATUS[0]}
 awk '/Total: +[0-9]+, Errors: +[0-9]+, Failed: +[0-9]+, Skipped: +[0-9]+/ {
        gsub(/,/, ""); for (i = 1; i <= NF; i++) { if ($i == "Total:") t += $(i+1); if ($i == "Errors:") e += $(i+1); if ($i == "Failed:") f += $(i+1); if ($i == "Skipped:") s += $(i+1) } }
