@@ -68,7 +68,7 @@ Module EPSON_TM
     End Function
 
     Public Function BCMD_SetSHSW(Optional ByVal SH As Integer = 0, Optional ByVal SW As Integer = 0) As Byte()
-        Return {&H1B, &H21, SH, &H1C, &H21, SH}
+        Return {&H1B, &H21, SH, &H1C, &H21, SW}
     End Function
 
     Public Function BCMD_SetCNCharSpace(ByVal CNCharSpace As Integer) As Byte()
@@ -89,7 +89,7 @@ Module EPSON_TM
     End Function
 
     Public Function BCMD_CutALL() As Byte()
-        Return {&H1B, &H56, &H41, &H0}
+        Return {&H1D, &H56, &H41, &H0}
     End Function
 
     Public Function BCMD_PrintBMP(ByVal KeyCode1 As Integer, ByVal KeyCode2 As Integer) As Byte()
