@@ -16,6 +16,7 @@ Public Class FitsFTP
     Public Property SendDir As String = ""
     Public Property GetDir As String = ""
     Private mhConnection As Integer
+    Private mhInternet As Long
 
     Public Sub New()
         Dim lsPort, lsPassive As String
@@ -82,13 +83,16 @@ Public Class FitsFTP
         If RemoteHost = "" Then
             ErrorMesssage = _T("沒有設定FTP主機")
             WriteLog(ErrorMesssage)
+            InternetCloseHandle(hInternet)
             Exit Function
         End If
         If RemoteUser = "" Then
             ErrorMesssage = _T("沒有設定FTP登入帳號")
             WriteLog(ErrorMesssage)
+            InternetCloseHandle(hInternet)
             Exit Function
         End If
+        mhInternet = hInternet
         ' Port 0 means unset and selects the standard FTP port 21.
         If RemotePort = 0 Then
             liPort = 21
@@ -120,6 +124,10 @@ ErrorEnd:
         ' Zero means no connection was ever made, so there is nothing to close.
         If mhConnection Then
             InternetCloseHandle(mhConnection)
+        End If
+        If mhInternet Then
+            InternetCloseHandle(mhInternet)
+            mhInternet = 0
         End If
     End Sub
 
