@@ -43,6 +43,7 @@ Public Class FitsCollection(Of T)
       Set(ByVal value As T)
          psKey = psKey.ToLower()
          If _dict.ContainsKey(psKey) Then
+            _list(_dict.Keys.ToList().IndexOf(psKey)) = value
             _dict(psKey) = value
          Else
             AddItem(psKey, value)
@@ -111,7 +112,7 @@ Public Class FitsCollection(Of T)
    ''' <returns>A boolean indicating whether the collection contains the specific key.</returns>
    ''' <remarks></remarks>
    Public Function ContainsKey(ByVal psKey As String) As Boolean
-      Return _dict.ContainsKey(psKey)
+      Return _dict.ContainsKey(psKey.ToLower())
    End Function
 
 End Class
