@@ -39,6 +39,7 @@ Public Class FitsConnection
         End If
 
         If psConnectionString <> "" Then msCntStr = psConnectionString
+        If Me.IsOpen Then mCnt.Close()
         mCnt = New ADODB.Connection
         mCnt.ConnectionString = msCntStr
         mCnt.CursorLocation = CursorLocationEnum.adUseClient
@@ -51,7 +52,7 @@ Public Class FitsConnection
             mCnt = Nothing
             Return False
         End Try
-        msCntStr = psConnectionString
+        If psConnectionString <> "" Then msCntStr = psConnectionString
         Me.SetDBType(msCntStr)
         Return True
     End Function
@@ -127,7 +128,7 @@ Public Class FitsConnection
                 mType = DBType.SQLite
             Case "MSDAORA"
                 msGetDateString = "SYSDATE"
-                msQuotChar = "TO_DATE"
+                msQuotChar = "'"
                 msGetNewRNo = " SELECT @@IDENTITY AS 'NewRNo' "
                 mType = DBType.Oracle
             Case "MSDASQL"
@@ -292,10 +293,12 @@ Public Class FitsConnection
         End If
         RS = mCnt.Execute(SQL)
         If RS.EOF = True Then
+            RS.Close()
             psParamValue = ""
             Return False
         End If
         psParamValue = RS.Fields(0).Value & ""
+        RS.Close()
         If psParamValue = "" Then Return False
         Return True
     End Function
@@ -349,11 +352,15 @@ ErrorProc:
         End If
 
         RS = Me.mCnt.Execute(Me.SQL)
-        If RS.EOF = True Then Return False
+        If RS.EOF = True Then
+            RS.Close()
+            Return False
+        End If
 
         psDscp = RS.Fields("Dscp").Value & ""
         psProgCode = RS.Fields("ProgCode").Value & ""
         psRemark = RS.Fields("Remark").Value & ""
+        RS.Close()
         Return True
     End Function
 
@@ -374,12 +381,15 @@ ErrorProc:
                 Me.SQL = Me.SQL & " WHERE upper(CodeType) = " & QuotStr(psCodeType.ToUpper)
                 Me.SQL = Me.SQL & "   AND upper(Dscp) = " & QuotStr(psDscp.ToUpper)
             Else
-                Me.SQL = Me.SQL & " WHERE CodeType = " & QuotStr(psCodeType.ToUpper)
-                Me.SQL = Me.SQL & "   AND Dscp = " & QuotStr(psDscp.ToUpper)
+                Me.SQL = Me.SQL & " WHERE CodeType = " & QuotStr(psCodeType)
+                Me.SQL = Me.SQL & "   AND Dscp = " & QuotStr(psDscp)
             End If
 
             RS = Me.mCnt.Execute(Me.SQL)
-            If RS.EOF = True Then Return ""
+            If RS.EOF = True Then
+                RS.Close()
+                Return ""
+            End If
 
             vCode = RS.Fields("Code").Value & ""
             RS.Close()
@@ -397,8 +407,8 @@ ErrorProc:
             Dim RS As ADODB.Recordset
             Dim SQL As String = "select rno from xxcode "
             If Me.mType = DBType.Postgres Then
-                SQL = SQL & " where upper(codetype) = " & QuotStr(psCodeType)
-                SQL = SQL & "      and upper(code) = " & QuotStr(psCode)
+                SQL = SQL & " where upper(codetype) = " & QuotStr(psCodeType.ToUpper)
+                SQL = SQL & "      and upper(code) = " & QuotStr(psCode.ToUpper)
             Else
                 SQL = SQL & " where codetype = " & QuotStr(psCodeType)
                 SQL = SQL & "      and code = " & QuotStr(psCode)
@@ -515,6 +525,7 @@ ErrorProc:
             WriteLog(psSQL)
             Return False
         End Try
+        If RS Is Nothing Then Return False
         Return RS.WriteToFile(psFileName, pEncoding, "", False, True, ",")
 
     End Function
@@ -702,8 +713,14 @@ ErrorProc:
         Try
             vRS.Update()
         Catch ex As Exception
+            Try
+                vRS.CancelUpdate()
+                vRS.Close()
+            Catch
+            End Try
             Return False
         End Try
+        vRS.Close()
 
         If piNoNext > 999 Then
             psNoStr = psNoBy & Format(piNoNext, "0000")
@@ -734,6 +751,7 @@ ErrorProc:
             End With
             Return True
         Catch ex As Exception
+            WriteErr(ex, "getNoNext")
         End Try
         Return False
     End Function

@@ -324,6 +324,20 @@ Public Class Recordset
         _changed.Add(_pos)
     End Sub
 
+    ''' <summary>Drops what Update has not written yet: rows AddNew started go, changed rows get their read values back.</summary>
+    Public Sub CancelUpdate()
+        For liRow As Integer = Opened().Rows.Count - 1 To 0 Step -1
+            If _original(liRow) Is Nothing Then
+                Rows.RemoveAt(liRow)
+                _original.RemoveAt(liRow)
+            ElseIf _changed.Contains(liRow) Then
+                Rows(liRow) = CType(_original(liRow).Clone(), Object())
+            End If
+        Next
+        _changed.Clear()
+        _pos = Math.Min(_pos, Rows.Count)
+    End Sub
+
     ''' <summary>Writes the changed rows to the table the source selects from: an insert for a new row, else an update of the row as it was read.</summary>
     Public Sub Update()
         Dim lTable As Match = Regex.Match(_source, "\bfrom\s+([\w\.""\[\]]+)", RegexOptions.IgnoreCase)
