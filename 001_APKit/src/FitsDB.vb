@@ -327,6 +327,7 @@ L1:
         sr.Close()
 L0:
         On Error Resume Next
+        If sr IsNot Nothing Then sr.Close()
         Exit Sub
 L1:
         ErrorSave("JPCode_Init", "")
@@ -493,7 +494,7 @@ L1:
 
                 Select Case pRST.DataType(i)
                     Case FitsDataType.Numeric
-                        sJson += sData
+                        sJson += If(sData = "", "null", sData)
                     Case Else
                         sJson += QuotDStr(sData)
                 End Select
@@ -578,7 +579,8 @@ L1:
     End Function
     ''' <summary>
     ''' Trims the value and wraps it in double quotes. Inner double quotes become single quotes
-    ''' instead of being escaped, so 12"x becomes "12'x". Other characters are written as they are.
+    ''' instead of being escaped, so 12"x becomes "12'x". Backslashes, line breaks and tabs are escaped;
+    ''' other characters are written as they are.
     ''' </summary>
     Function QuotJSON(pvStr As String) As String
         If pvStr = "" Then
@@ -588,6 +590,10 @@ L1:
 
         Dim s As String
         s = Trim(pvStr)
+        s = Replace(s, "\", "\\")
+        s = Replace(s, vbCr, "\r")
+        s = Replace(s, vbLf, "\n")
+        s = Replace(s, vbTab, "\t")
 
         If InStr(1, s, """", vbTextCompare) > 0 Then
             QuotJSON = """" & Replace(s, """", "'",,, vbTextCompare) & """"
