@@ -204,6 +204,7 @@ L1:
 			sRNO = ""
 			rs = pCnt.Execute(gGetNEWRNO)
 			sRNO = rs.Fields(0).Value & ""
+			rs.Close()
 			RNo = Val(sRNO)
 		Catch ex As Exception
 			WriteErr(ex)
@@ -748,7 +749,9 @@ L1:
 
 			pRst = pCnt.Execute(sSQL)
 			Call GetSchema(pRst)
+			pRst.Close()
 		Catch ex As Exception
+			WriteErr(ex, sSQL)
 		End Try
 
 	End Sub
@@ -766,6 +769,7 @@ L1:
 			pRst = pCnt.Execute(sSQL, 0)
 			Call GetSchema(pRst)
 		Catch ex As Exception
+			WriteErr(ex, sSQL)
 		End Try
 
 	End Sub
@@ -783,6 +787,7 @@ L1:
 			pRst = pCnt.Execute(sSQL, 0)
 			Call GetSchema(pRst.ADORecordset)
 		Catch ex As Exception
+			WriteErr(ex, sSQL)
 		End Try
 
 	End Sub
