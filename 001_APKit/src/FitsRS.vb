@@ -528,13 +528,15 @@ Public Class FitsRS
                 MoveNext()
             End While
         Catch ex As Exception
-            ' Exceptions raised while writing are reported through ErrorProc and do not change
-            ' the return value.
+            ' Exceptions raised while writing are reported through ErrorProc, and False is
+            ' returned.
             ErrorProc("FitsRS.WriteToFile")
+            If lwFile IsNot Nothing Then lwFile.Close()
+            Return False
         End Try
 
-        ' The writer is closed outside the Try, so a partly written file is still released
-        ' after an error.
+        ' The writer is closed here, or in the Catch, so a partly written file is still
+        ' released after an error.
         If lwFile IsNot Nothing Then lwFile.Close()
         Return True
 
