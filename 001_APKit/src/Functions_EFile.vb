@@ -47,7 +47,7 @@ Partial Friend Module bmBK3
 				lNdx = 0
 			End If
 			sLine = rFile.ReadLine
-			If rFile.EndOfStream Then Exit Do
+			If sLine Is Nothing Then Exit Do
 			iRecCt += 1
 			vVals = Split(sLine, ",")
 			For ndx = 0 To UBound(vVals)
@@ -74,6 +74,7 @@ EXITPROC:
 EH:
 		sERRSource = "LoadInvEfile_" & sFileName & "_ERR> Line: " & iRecCt & ", Rec: " & lNdx
 		ErrorProc(sERRSource)
+		r = False
 		GoTo EXITPROC
 	End Function
 End Module
