@@ -150,7 +150,7 @@ ErrorEnd:
                 pFG.AddItem(lsItem, liInsertStart + 1)
                 pFG.Row = liInsertStart + 1
             End If
-            pFG.RowData(pFG.Rows - 1) = GridFunc.FGROWQUERY  '設為查詢的資料
+            pFG.RowData(pFG.Row) = GridFunc.FGROWQUERY  '設為查詢的資料
 
             liCount = liCount + 1
             liInsertStart = liInsertStart + 1
@@ -161,7 +161,7 @@ ErrorEnd:
         piRecCount = liCount
 
 ErrorEnd2:
-        lrs.Close()
+        If lrs IsNot Nothing Then lrs.Close()
         pFG.Redraw = C1.Win.C1FlexGrid.Classic.RedrawSettings.flexRDDirect 'TRUE
         Exit Sub
 ErrorEnd:
@@ -204,7 +204,7 @@ ErrorEnd:
             Next
 
             pFG.AddItem(lsItem, liInsertStart)
-            pFG.RowData(pFG.Rows - 1) = FGROWQUERY  '設為查詢的資料
+            pFG.RowData(liInsertStart) = FGROWQUERY  '設為查詢的資料
 
             icount = icount + 1
             liInsertStart = liInsertStart + 1
@@ -216,7 +216,7 @@ ErrorEnd:
         pFG.Row = liInsertStart - 1
 
 ErrorEnd2:
-        lrs.Close()
+        If lrs IsNot Nothing Then lrs.Close()
         pFG.Redraw = C1.Win.C1FlexGrid.Classic.RedrawSettings.flexRDDirect 'TRUE
         Exit Sub
 ErrorEnd:
@@ -235,6 +235,7 @@ ErrorEnd:
 
         pFG.Redraw = C1.Win.C1FlexGrid.Classic.RedrawSettings.flexRDNone 'FALSE
         FGLoad(pFG, lrs)
+        lrs.Close()
         pFG.Redraw = C1.Win.C1FlexGrid.Classic.RedrawSettings.flexRDBuffered 'TRUE
 
         Exit Sub
