@@ -58,9 +58,11 @@ Public Class RMDB
         End If
         msHost = _param("host")
         miPort = ValFS(_param("Port"))
-        ' APID and CommandLens are Shared, so they apply to every RMDB instance. The login command
-        ' is built with "APHQ", and the ID the server returns replaces it for all later commands.
+        ' CommandLens is Shared, so it applies to every RMDB instance. The login command is built
+        ' with "APHQ", and the ID the server returns replaces it for this instance's later commands.
         RMCommand.APID = "APHQ"
+        msAPID = "APHQ"
+        miCmdTimeOut = piCommandTimeOut
         If msHost = "" OrElse miPort = 0 Then
             msErrorMessage = _T("未設定主機IP", "")
             Return False
@@ -81,6 +83,7 @@ Public Class RMDB
             _UTF8Mode = False
         End If
         RMCommand.APID = Mid(lCmd.ResponseData, 6, 4)
+        msAPID = RMCommand.APID
         lsDBType = Mid(lCmd.ResponseData, 10)
         '    SQLite
         '    MSSQL
@@ -105,6 +108,8 @@ Public Class RMDB
     End Function
     Private msHost As String = ""
     Private miPort As Integer = 0
+    Private msAPID As String = "APHQ"
+    Private miCmdTimeOut As Integer = 0
 
     Private Function ExecCmd(ByRef pCommand As RMCommand) As Boolean
         ' Each command opens its own TCP connection and closes it after the reply.
@@ -122,15 +127,17 @@ Public Class RMDB
             Return False
         End Try
         lCnt.NoDelay = False
+        If miCmdTimeOut > 0 Then lCnt.ReceiveTimeout = miCmdTimeOut * 1000
         DoEvents()
 
         Dim ASCIICode() As Byte
         Dim baMsg As Byte()
+        pCommand.Text = msAPID & Mid(pCommand.Text, Len(RMCommand.APID) + 1)
         Dim lsMsg As String = pCommand.Text
-        ' The text is first encoded with the system ANSI code page, so in UTF-8 mode any character
-        ' that code page cannot represent is lost before the conversion.
+        ' In UTF-8 mode the text is encoded directly as UTF-8; otherwise the system ANSI code page
+        ' is used.
         If _UTF8Mode Then
-            ASCIICode = Text.Encoding.Convert(Text.Encoding.Default, Text.Encoding.UTF8, Text.Encoding.Default.GetBytes(lsMsg))
+            ASCIICode = Text.Encoding.UTF8.GetBytes(lsMsg)
         Else
             ASCIICode = Text.Encoding.Convert(Text.Encoding.Default, Text.Encoding.Default, Text.Encoding.Default.GetBytes(lsMsg))
         End If
@@ -143,19 +150,27 @@ Public Class RMDB
         baMsg(ASCIICode.Length) = ENDCHAR
 
         Dim lstm As NetworkStream = lCnt.GetStream
-        lstm.Write(baMsg, 0, baMsg.Length)
+        Try
+            lstm.Write(baMsg, 0, baMsg.Length)
+        Catch ex As Exception
+            msErrorMessage = _T("連線失敗", "")
+            lstm.Close()
+            lCnt.Close()
+            Return False
+        End Try
         Dim lbaRead() As Byte
         Dim iTotalReads As Integer = 0
 
         lbaRead = New Byte(-1) {}
         lDone = False
-        ' The loop ends only when a chunk contains an ETX byte or a read throws. It polls
-        ' DataAvailable instead of blocking.
+        ' The loop ends when a chunk contains an ETX byte, the server closes the connection or a
+        ' read throws. Each read blocks until data arrives.
         Do
             Dim lba(1024) As Byte
             Try
-                If lstm.DataAvailable Then
-                    liReadLens = lstm.Read(lba, 0, lba.Length)
+                liReadLens = lstm.Read(lba, 0, lba.Length)
+                If liReadLens = 0 Then Exit Do
+                If liReadLens > 0 Then
                     Dim liETXID As Integer = Array.IndexOf(Of Byte)(lba, ENDCHAR)
                     If liETXID >= 0 Then
                         '//Hit the ETX(=3)
@@ -369,7 +384,8 @@ Public Class RMDB
             lsSQL &= " WHERE " & psKeyField & " = " & QuotStr(psKey, False)
         End If
         Try
-            Execute(lsSQL)
+            Dim lRst As RMRST = Execute(lsSQL)
+            If lRst.ReturnCode <> "00" Then Return False
             Return True
         Catch ex As Exception
             WriteErr(ex, "DelByKey", lsSQL)
@@ -381,7 +397,8 @@ Public Class RMDB
         Dim lsSQL As String = "DELETE From " & psTableName
         lsSQL &= " WHERE rno = " & piRNo
         Try
-            Execute(lsSQL)
+            Dim lRst As RMRST = Execute(lsSQL)
+            If lRst.ReturnCode <> "00" Then Return False
             Return True
         Catch ex As Exception
             WriteErr(ex, "DelByRNo", lsSQL)
