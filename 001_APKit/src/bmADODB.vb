@@ -93,6 +93,7 @@ EXIT_LINE:
             rsRight = gCnt.Execute(vSQL)
         Catch ex As Exception
             WriteErr(ex, "ADODB.ChkRight")
+            Return False
         End Try
         If rsRight.EOF Then
             Return False
@@ -125,6 +126,7 @@ EXIT_LINE:
             End If
         Catch ex As Exception
             WriteErr(ex, "ADODB.getCodeDscp")
+            Return False
         End Try
         If rsRead.EOF Then
             Return False
@@ -164,6 +166,10 @@ EXIT_LINE:
                     WriteAPLog(My.Application.Info.AssemblyName, "getNo_MSSQL", vErrMsg)
                     Return False
                 End If
+            Case Else
+                vErrMsg = _T("編號程序錯誤") & "-NoCode:" & psNoCode & "/NoBy:" & psNoBy
+                WriteAPLog(My.Application.Info.AssemblyName, "getNo_" & gDBDscp, vErrMsg)
+                Return False
         End Select
         Return True
     End Function
@@ -197,6 +203,11 @@ EXIT_LINE:
         Try
             rsNo.Update()
         Catch ex As Exception
+            Try
+                rsNo.CancelUpdate()
+                rsNo.Close()
+            Catch
+            End Try
             getNoMDB = False
             Exit Function
         End Try
@@ -285,6 +296,8 @@ EXIT_LINE:
             End If
         Catch ex As Exception
             WriteErr(ex, "bmADODB.GetParamValue")
+            psParamValue = ""
+            Return False
         End Try
         If rsRead.EOF Then
             psParamValue = ""
@@ -527,6 +540,8 @@ EXIT_LINE:
             Loop
         Catch ex As Exception
             WriteErr(ex, "WriteToText", _T("寫入檔案錯誤") & ":" & psFile)
+            fp1.Close()
+            Return False
         End Try
         fp1.Close()
         Return True
@@ -591,6 +606,8 @@ EXIT_LINE:
             fp1.Close()
         Catch ex As Exception
             WriteErr(ex, "WriteToCSV", _T("寫入檔案錯誤") & ":" & psFileName)
+            fp1.Close()
+            Return False
         End Try
         Return True
     End Function
@@ -836,7 +853,7 @@ EXIT_LINE:
 
             WriteLog("APID:" & gAPID)
             If ConnectADO(gCntStr, gCnt, 10) = False Then
-                vMsg = _T("連線失敗!") & vbCrLf & gDS & vbCrLf
+                vMsg = _T("連線失敗!") & vbCrLf & "APID:" & gAPID & vbCrLf
                 MsgBox(vMsg)
                 End
             Else
@@ -959,7 +976,7 @@ EXIT_LINE:
         rsRight = cCntIDMENU.Execute(vSQL)
         If rsRight.EOF Then
             psRetMsg = "ErrorNoUserRec:" & gUserID
-            Exit Function
+            GoTo EXIT_LINE
         End If
         gUserPwd = rsRight.Fields("UserPwd").Value & ""
 
@@ -999,12 +1016,12 @@ EXIT_LINE:
         End If
         If rsRight.EOF Then
             psRetMsg = "ErrorNoRightRec:" & gGrpID & "-" & vRightID
-            Exit Function
+            GoTo EXIT_LINE
         End If
         rRight.RFlag = rsRight.Fields("RFlag").Value & ""
         If rRight.RFlag = "N" Then
             psRetMsg = "ErrorNoRunRight"
-            Exit Function
+            GoTo EXIT_LINE
         End If
         rRight.AFlag = rsRight.Fields("AFlag").Value & ""
         rRight.DFlag = rsRight.Fields("DFlag").Value & ""
@@ -1022,10 +1039,11 @@ EXIT_LINE:
         SetRight = True
 
 EXIT_LINE:
+        If Err.Number <> 0 Then ErrorProc("SetRight")
         On Error GoTo 0
+        If cCntIDMENU IsNot Nothing AndAlso cCntIDMENU.State = 1 Then cCntIDMENU.Close()
         cCntIDMENU = Nothing
         Exit Function
-        ErrorProc("SetRight")
         Resume Next
 
 
