@@ -219,10 +219,10 @@ ErrorHandler:
 
         vOut = Chr(27) & "p02" & Chr(250)
         Call EscP_Text(vbPort, vOut)
-        EscP_Close(vbPort)
 
 EndFunction:
         On Error Resume Next
+        If vbPort <> IntPtr.Zero Then EscP_Close(vbPort)
         Exit Sub
 ErrorHandler:
         ErrorProc("bmBK3_OPENCASHDRAWER_WINDRV")
