@@ -169,9 +169,9 @@ Partial Module bmBK3
             rs.MoveNext()
         Loop
 
-        ' From here on, failed ORDERI or VCARDLOG updates do not reach ErrHandler, and the
-        ' function still returns True.
-        On Error Resume Next
+        ' From here on, failed ORDERI or VCARDLOG updates also reach ErrHandler, and the
+        ' function returns False.
+        On Error GoTo ErrHandler
         '****  記錄有關此計價自計價的扣減部份
         Select Case gvCustApp
             ' For this customer, existing item remarks are kept. For all others, remarks longer
