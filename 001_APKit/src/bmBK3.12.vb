@@ -71,7 +71,7 @@ Partial Module bmBK3
         vPayAmt3 = ValFS(vItemSpl(9))
         vPayAmt4 = ValFS(vItemSpl(10))
         vDeductAmt = ValFS(vItemSpl(11))
-        vMiscAmt = ValFS(vItemSpl(12))
+        If UBound(vItemSpl) >= 12 Then vMiscAmt = ValFS(vItemSpl(12)) Else vMiscAmt = "0"
         '
         vStoreID = vStoreID
         '1.回復OCHECK
