@@ -259,6 +259,7 @@ Partial Module bmBK3
         vSQL = vSQL & "From TK_H "
         vSQL = vSQL & " WHERE TKDateS = " & goFC.QuotDate(pvOPDate)
         vSQL = vSQL & "   and StoreID = " & QuotStr(gStoreID)
+        Err.Clear()
         rs = goFC.Execute(vSQL)
 
         If Not rs.EOF And Err.Number = 0 Then
@@ -276,6 +277,7 @@ Partial Module bmBK3
         vSQL = vSQL & "   and StoreID = " & QuotStr(gStoreID) & ")"
         vSQL = vSQL & "  or ( TKDateU = " & goFC.QuotDate(pvOPDate)
         vSQL = vSQL & "   and UStoreID = " & QuotStr(gStoreID) & ")"
+        Err.Clear()
         rs = goFC.Execute(vSQL)
 
         If Not rs.EOF And Err.Number = 0 Then
@@ -293,6 +295,7 @@ Partial Module bmBK3
             vSQL = vSQL & " From UCardLog2"
             vSQL = vSQL & " WHERE OPDate = " & goFC.QuotDate(pvOPDate)
             vSQL = vSQL & " ORDER BY RNo"
+            Err.Clear()
             rs = goFC.Execute(vSQL)
 
             If Not rs.EOF And Err.Number = 0 Then
@@ -309,6 +312,7 @@ Partial Module bmBK3
             vSQL = vSQL & " From UCardLog"
             vSQL = vSQL & " WHERE OPDate = " & goFC.QuotDate(pvOPDate)
             vSQL = vSQL & " ORDER BY RNo"
+            Err.Clear()
             rs = goFC.Execute(vSQL)
 
             If Not rs.EOF And Err.Number = 0 Then
