@@ -101,7 +101,7 @@ ErrProc:
 		pvCashOut = 0
 		pvPrePayAmt = 0
 		pvNIamt = 0
-		pvDeductAmt = 0
+		pvTaxAmt = 0
 		pvSalesAmt = 0
 		pvCustTotal = 0
 		pvCustAvgAmt = 0
@@ -263,8 +263,9 @@ ErrProc:
 		pvCashOut = 0
 		pvPrePayAmt = 0
 		pvNIamt = 0
-		pvDeductAmt = 0
+		pvTaxAmt = 0
 		pvSalesAmt = 0
+		pvCustTotal = 0
 
 		' Every query below reuses this filter on alias c, so the OCHECK query must also alias its
 		' table as c.
@@ -282,6 +283,7 @@ ErrProc:
 		bmADODB.vSQL += "   , Sum(CustTotal) as CustTotal"
 		bmADODB.vSQL += " From OCHECK c"
 		bmADODB.vSQL &= lsWhere
+		bmADODB.vSQL += " GROUP By c.OPDate"
 		rsA = goFC.Execute(vSQL)
 		If rsA.EOF Then
 			lsMsg = "沒有當日交易資料"
@@ -327,7 +329,7 @@ ErrProc:
 			bmADODB.vSQL += "    ON i.RefCheckNo = c.CheckNo "
 			bmADODB.vSQL &= lsWhere
 			bmADODB.vSQL += "   AND i.Price > 0 "
-			bmADODB.vSQL += "   AND i.RefKPType = 'NI' "
+			bmADODB.vSQL += "   AND (i.RefKPType = 'NI' or i.ItemType = 'NI' )"
 			rsA = goFC.Execute(vSQL)
 			If Not rsA.EOF Then
 				lvNIamt = ValFS(rsA("SumAmt") & "")
