@@ -105,6 +105,7 @@ Partial Module bmBK3
         goFC.Execute(vSQL, vRecAffected)
         If vRecAffected <= 0 Then
             WriteLog("TK_I SQL:" & vSQL)
+        Else
             WriteLog("TK_I del:" & vRecAffected)
         End If
 
