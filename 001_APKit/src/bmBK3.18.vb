@@ -509,9 +509,8 @@ ErrHand:
         txt = pvSR.ReadLine
         pvSR.Close()
         vStr = Split(txt, ",")
-        ' A line with only 3 or 4 fields passes this check, then fails at vStr(3). ErrHand then
-        ' returns False.
-        If vStr.Length < 3 Then
+        ' The line needs at least 5 fields: MinNo, MaxNo, ApplyNo, InvYear and InvMonth.
+        If vStr.Length < 5 Then
             vMsg = _T("檔案格式錯誤:" & InvNoBEFile, "")
             Call frmMsg.ShowMsg(vMsg, "", False)
             GoTo AllExit
