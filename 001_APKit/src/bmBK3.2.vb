@@ -601,6 +601,7 @@ ErrorHandler:
             sMailTo = goFC.Param("AP7EMail")
             sMultiMail = goFC.Param("AP7EMail2")
             If sMultiMail <> "" Then
+                If sMailTo <> "" Then sMailTo = sMailTo & ","
                 sMailTo = sMailTo & sMultiMail
             End If
         End If
