@@ -81,6 +81,7 @@ L0:
         ' Disposing the message also releases the open attachment file.
         Msg.Dispose()
         Msg = Nothing
+        SmtpMail.Dispose()
         SmtpMail = Nothing
         Return (bResult)
 L1:
