@@ -121,7 +121,12 @@ Partial Module bmBK3
 
         '將invNoBENext.txt 改名為invNoBE.txt
         Dim lsLastInvNo As String = GetSetting("BK3", "IP", "LastInvNo", "")
-        SetInvNoBE(pvPath, lsLastInvNo)
+        If SetInvNoBE(pvPath, lsLastInvNo) = False Then
+            liln = _T("發票換期失敗, 下一批發票設定資料錯誤:" & lsFN_Next, "")
+            bmBase.WriteLog("CheckInvTerm:" & liln)
+            frmMsg.ShowMsg(liln, "", False)
+            Exit Function
+        End If
 
         liln = _T("發票換期成功:" & lsTerm, "")
 
