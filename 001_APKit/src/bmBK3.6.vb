@@ -379,7 +379,8 @@ Exit_Block:
         Exit Function
 Err_Handle:
         ErrorSave("GenPOFile")
-        Resume Next
+        GenPOFile = False
+        Resume Exit_Block
     End Function
 
     Public Function GetTblSeq(ByVal psNoByDate As String, ByVal psAreaNo As String, _
