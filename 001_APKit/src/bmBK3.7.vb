@@ -29,6 +29,7 @@ Partial Module bmBK3
         Dim iL As Object
         Dim iCol As Object
         Dim stemp1
+        Dim iRNo
 
         If pvDir = "" Then Exit Function
         If Not DirExists(pvDir) Then Exit Function
@@ -56,7 +57,9 @@ Partial Module bmBK3
         vSQL = "Select * from PO_H "
         vSQL = vSQL & " Where OrderNO = " & QuotStr(vOrderNo2, False)
         lrs = goFC.Execute(vSQL)
-        If Not lrs.EOF Then
+        bExist = Not lrs.EOF
+        lrs.Close()
+        If bExist Then
             If pbOverWrite Then
                 vSQL = "Delete from PO_I "
                 vSQL = vSQL & " Where OrderNO = " & QuotStr(vOrderNo2, False)
@@ -64,6 +67,8 @@ Partial Module bmBK3
                 vSQL = "Delete from PO_H "
                 vSQL = vSQL & " Where OrderNO = " & QuotStr(vOrderNo2, False)
                 goFC.Execute(vSQL)
+            Else
+                GoTo Exit_Function
             End If
         End If
 
@@ -102,16 +107,16 @@ Partial Module bmBK3
                         vErrInfo = _T("欄位定義行的格式錯誤", "") & ",TableName = " & vTableName
                         GoTo Exit_Function
                     End If
-                    Dim iRNo
                     iRNo = -1
+                    vFields = ""
                     vArr = Split(vSR2, ",", -1, vbTextCompare)
                     For iCol = 0 To UBound(vArr)
                         Select Case UCase(vArr(iCol))
                             Case "RNO"
                                 iRNo = iCol
                             Case Else
-                                If iCol = 0 Then
-                                    vFields = vArr(0)
+                                If vFields = "" Then
+                                    vFields = vArr(iCol)
                                 Else
                                     vFields = vFields & "," & vArr(iCol)
                                 End If
@@ -124,6 +129,8 @@ Partial Module bmBK3
             End If
 
             If vTableName = "" Then Continue Do
+            If Len(vSR2) < 1 Then Continue Do
+            vExeStr = ""
 
             vArr = Split(vSR2, ",", -1, vbTextCompare)
             For iCol = 0 To UBound(vArr)
@@ -142,7 +149,8 @@ Partial Module bmBK3
                             End If
                         End If
                 End Select
-                If iCol = 0 Then
+                If iCol = iRNo Then
+                ElseIf vExeStr = "" Then
                     vExeStr = vArr(iCol)
                 Else
                     vExeStr = vExeStr & "," & vArr(iCol)
@@ -243,6 +251,7 @@ Err_Renamed:
                 iL = iL + 1
             End If
 
+            If Len(sLine) < 1 Then Continue Do
             vArr = Split(sLine, ",", -1, vbTextCompare)
             For ii = viStartField To UBound(vArr)
                 If Len(vArr(ii)) < 1 Then vArr(ii) = "NULL"
@@ -309,6 +318,7 @@ Err_Renamed:
         End If
 
 Exit_Function:
+        On Error Resume Next
         rs2.Close()
         Exit Function
 Err_Renamed:
