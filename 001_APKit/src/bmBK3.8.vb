@@ -174,10 +174,13 @@ Partial Module bmBK3
             End If
         End If
 
-        ' Set once every export has run, even if some WriteToCSV calls failed.
-        liRC = True
+        ' Set once every export has run; False if any WriteToCSV call failed, with the failed
+        ' tables logged.
+        If ls <> "" Then Call WriteAPLog(App.EXEName, "DailyIDMenuBackup", ls, Nothing)
+        liRC = (ls = "")
 ExitHandler:
         On Error Resume Next
+        If pB IsNot Nothing Then pB.Close()
         Return liRC
 ErrorHandler:
         Call ErrorProc("bmBK3_DailyIDMenuBackup")
@@ -287,9 +290,8 @@ ErrorHandler:
         For Each oCtrl In pPanel.Controls
             Select Case LCase(LeftFS(oCtrl.Name, 3))
                 Case "pnl", "tab", "pag", "grp"
-                    ' Nested containers are always read under App.EXEName; psRegProgID applies
-                    ' only to controls directly on pPanel.
-                    initRegistryPanel(oCtrl, "")
+                    ' Nested containers are read under the same program id as pPanel.
+                    initRegistryPanel(oCtrl, psRegProgID)
                 Case Else
                     If TypeOf oCtrl Is CheckBox Then
                         oChk = oCtrl
@@ -403,6 +405,7 @@ ErrorHandler:
             Else
                 lsSQL = "ALTER TABLE MatRpt ADD [Price] Money NULL "
             End If
+            Call VB.Err.Clear()
             goFC.Execute(lsSQL, 0)
             ' A failure to add is logged as the column already existing. The probe only shows that
             ' at least one column is missing, so both adds are tried.
