@@ -165,6 +165,7 @@ Partial Module bmBK3
                         If UBound(arr) < 2 Then
                             sMsg = _T("行號") & nCount & _T("格式錯誤:") & i
                             WriteLog(sMsg)
+                            Continue While
                         End If
                         sKey = arr(1)
                         sValue = arr(2)
@@ -180,6 +181,7 @@ Partial Module bmBK3
                         If UBound(arr) < 4 Then
                             sMsg = _T("行號") & nCount & _T("格式錯誤:") & i
                             WriteLog(sMsg)
+                            Continue While
                         End If
                         s1 = arr(1)
                         s2 = arr(2)
