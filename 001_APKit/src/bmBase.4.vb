@@ -43,9 +43,12 @@ Partial Module bmBase
                         psLine = psKey1 & "," & psKey2 & "," & psKey3 & "," & pKey3.GetValue(psKey3)
                         pWriter.WriteLine(psLine)
                     Next
+                    pKey3.Close()
                 Next
+                pKey2.Close()
             End If
         Next
+        pKey1.Close()
 
         bRet = True
 1:
@@ -184,6 +187,7 @@ ErrProc:
             If StartDocPrinter(hPrinter, 1, di) Then
                 If StartPagePrinter(hPrinter) = False Then
                     EndDocPrinter(hPrinter)
+                    ClosePrinter(hPrinter)
                     Exit Function
                 End If
             Else
@@ -391,8 +395,8 @@ ErrProc:
         End If
         Dim p As System.Diagnostics.Process = New System.Diagnostics.Process()
         p.StartInfo.FileName = psExe
-        If InStr(psCmd, "\", CompareMethod.Text) > 0 Then
-            p.StartInfo.WorkingDirectory = GetPath(psCmd)
+        If InStr(psExe, "\", CompareMethod.Text) > 0 Then
+            p.StartInfo.WorkingDirectory = GetPath(psExe)
         End If
         p.StartInfo.Arguments = psArg
         ' Unlike StartProg, style 0 here is minimized with no window, and 1, the default, is
@@ -454,6 +458,7 @@ ErrProc:
             p.WaitForExit(piWaitSec * 1000)
             If p.HasExited = False Then
                 p.Kill()
+                p.Close()
                 Exit Function
             End If
         Else
