@@ -103,6 +103,7 @@ ErrorHandler:
                 Timeouts.WriteTotalTimeoutConstant = 0
                 Timeouts.WriteTotalTimeoutMultiplier = 0
                 If Not SetCommTimeouts(HandleCom, Timeouts) Then
+                    PortClose(HandleCom)
                     Return False
                 End If
 
@@ -110,6 +111,7 @@ ErrorHandler:
                 Return True
             Catch ex As Exception
                 ErrorSave("PortOpen")
+                If HandleCom.ToInt32 <> INVALID_HANDLE_VALUE Then PortClose(HandleCom)
                 Return False
             Finally
             End Try
@@ -212,7 +214,7 @@ ErrorHandler:
         If BytesRead >= 1 Then
             WriteLog("BytesRead:" & BytesRead)
             WriteLog("Hex:" & HexDumpA(readbuf, 10, " "))
-            psReadText = System.Text.Encoding.Default.GetString(readbuf)
+            psReadText = System.Text.Encoding.Default.GetString(readbuf, 0, BytesRead)
             pbRet = True
         End If
 
@@ -265,8 +267,11 @@ ErrorHandler:
     Public Function LoadImageFromFile(ByVal psFileName As String) As System.Drawing.Image
         On Error GoTo ErrorHandler
         Dim oStream As New System.IO.FileStream(psFileName, System.IO.FileMode.Open, System.IO.FileAccess.Read)
-        Dim pI As System.Drawing.Image = System.Drawing.Image.FromStream(oStream)
+        Dim oMem As New System.IO.MemoryStream()
+        oStream.CopyTo(oMem)
         oStream.Close()
+        oMem.Position = 0
+        Dim pI As System.Drawing.Image = System.Drawing.Image.FromStream(oMem)
         Return pI
         Exit Function
 ErrorHandler:
@@ -321,7 +326,7 @@ Exit_Sub:
 ErrHandle:
         Dim lsMsg As String
         lsMsg = "[" & "ClearFile" & "]" & Err.Source & "/" & Err.Erl & vbCrLf
-        lsMsg = "Err No: " & Err.Number & " => " & Err.Description
+        lsMsg = lsMsg & "Err No: " & Err.Number & " => " & Err.Description
         ' Errors here are written straight to a fixed file, not through the module's error
         ' routines.
         WriteText(lsMsg, "C:\APClient\LogC.txt", Nothing)
@@ -719,7 +724,7 @@ ErrorHandler:
         ' TO_DATE call. Any other value is used as the delimiter on both sides of the date.
         Select Case lsChar
             Case "TO_DATE"
-                lsDate = Format(psDate, "yyyy/MM/dd HH:mm:ss")
+                lsDate = Format(CVDate(psDate), "yyyy/MM/dd HH:mm:ss")
                 Return "TO_DATE('" & lsDate & "','yyyy/mm/dd hh24:mi:ss')"
             Case Else
                 lsDate = psDate
