@@ -381,7 +381,8 @@ L1:
             Return Drawing.Color.White
         End If
         tmp = psVB6ColorStr
-        tmp = Mid(psVB6ColorStr, 3)
+        tmp = Mid(psVB6ColorStr, 3).TrimEnd("&"c)
+        If tmp.Length > 6 Then tmp = tmp.Substring(tmp.Length - 6)
         tmp = New String("0"c, 6 - tmp.Length) + tmp
         tmp = "#FF" & tmp.Substring(4, 2) & tmp.Substring(2, 2) & tmp.Substring(0, 2)
         Return Drawing.ColorTranslator.FromHtml(tmp)
