@@ -204,7 +204,7 @@ errExit:
       Exit Sub
 errHandle:
       Call ErrorProc("LockForm")
-      Resume
+      Resume errExit
    End Sub
 
    ''' <summary>
@@ -250,7 +250,7 @@ errExit:
       Exit Sub
 errHandle:
       Call ErrorProc("UnlockForm")
-      Resume
+      Resume errExit
    End Sub
 
 
@@ -308,6 +308,7 @@ errExit:
       Return valReturn
 errHandle:
       Call ErrorSave("CallHttp", "")
+      If response IsNot Nothing Then response.Close()
       Resume errExit
    End Function
 
