@@ -306,9 +306,9 @@ PROC_ERR:
 
         asMsg = Split(sLine, ",")
 
-        ' Lines with fewer than three comma-separated fields are skipped. Option Compare Text
+        ' Lines with fewer than four comma-separated fields are skipped. Option Compare Text
         ' makes the "SYS" test case-insensitive.
-        If asMsg.Length >= 3 Then
+        If asMsg.Length >= 4 Then
           If asMsg(0) = "SYS" Then Continue Do
 
           ' The key may not exist yet, and deleting a missing key raises an error.
@@ -548,10 +548,12 @@ PROC_ERR:
       GoTo PROC_EXIT
     End If
 
-    ' Only a decimal point is rejected after IsNumeric, so any other form IsNumeric accepts still
-    ' returns True.
+    ' After IsNumeric, a decimal point or any character other than 0-9 is rejected.
     If Not IsNumeric(psBuf) Then GoTo PROC_EXIT
     If InStr(psBuf, ".") <> 0 Then GoTo PROC_EXIT
+    For Each c As Char In psBuf
+      If AscW(c) < 48 Or AscW(c) > 57 Then GoTo PROC_EXIT
+    Next
 
     CheckIntNum = True
 
