@@ -277,6 +277,8 @@ L1:     ErrorSave("SendSMTP")
         AP7UpdateProg = True
 
 L0:     On Error Resume Next
+        If hFtpSession <> 0 Then InternetCloseHandle(hFtpSession)
+        If hInet <> 0 Then InternetCloseHandle(hInet)
 
         Exit Function
 L1:     ErrorProc("AP7UpdateProg")
@@ -355,6 +357,8 @@ L1:     ErrorProc("AP7UpdateProg")
         FTPUpdateProg = True
 
 L0:     On Error Resume Next
+        If hFtpSession <> 0 Then InternetCloseHandle(hFtpSession)
+        If hInet <> 0 Then InternetCloseHandle(hInet)
 
         Exit Function
 L1:     ErrorProc("FTPUpdateProg")
@@ -424,6 +428,8 @@ L1:     ErrorProc("FTPUpdateProg")
         FTPUploadFits = True
 
 L0:     On Error Resume Next
+        If hFtpSession <> 0 Then InternetCloseHandle(hFtpSession)
+        If hInet <> 0 Then InternetCloseHandle(hInet)
         Exit Function
 L1:     ErrorProc("FTPUploadFits")
         Resume L0
@@ -510,6 +516,8 @@ L1:     ErrorProc("FTPUploadFits")
         FitsDownload = True
 
 L0:     On Error Resume Next
+        If hFtpSession <> 0 Then InternetCloseHandle(hFtpSession)
+        If hInet <> 0 Then InternetCloseHandle(hInet)
         Exit Function
 L1:     ErrorProc("FitsDownload")
         Resume L0
@@ -591,6 +599,8 @@ L1:     ErrorProc("FitsDownload")
         FTPUpdateAP7 = True
 
 L0:     On Error Resume Next
+        If hFtpSession <> 0 Then InternetCloseHandle(hFtpSession)
+        If hInet <> 0 Then InternetCloseHandle(hInet)
         Exit Function
 L1:     ErrorProc("FTPUpdateAP7")
         Resume L0
@@ -672,6 +682,8 @@ L1:     ErrorProc("FTPUpdateAP7")
         FTPUpdateBK35 = True
 
 L0:     On Error Resume Next
+        If hFtpSession <> 0 Then InternetCloseHandle(hFtpSession)
+        If hInet <> 0 Then InternetCloseHandle(hInet)
         Exit Function
 L1:     ErrorProc("FTPUpdateBK35")
         Resume L0
