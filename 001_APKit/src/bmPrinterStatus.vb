@@ -69,14 +69,14 @@ Module bmPrinterStatus
     Public Const CCHFORMNAME As Integer = 32
 
     Public Structure SYSTEMTIME
-        Dim wYear As Integer
-        Dim wMonth As Integer
-        Dim wDayOfWeek As Integer
-        Dim wDay As Integer
-        Dim wHour As Integer
-        Dim wMinute As Integer
-        Dim wSecond As Integer
-        Dim wMilliseconds As Integer
+        Dim wYear As Short
+        Dim wMonth As Short
+        Dim wDayOfWeek As Short
+        Dim wDay As Short
+        Dim wHour As Short
+        Dim wMinute As Short
+        Dim wSecond As Short
+        Dim wMilliseconds As Short
     End Structure
 
     Public Structure JOB_INFO_2
@@ -196,14 +196,12 @@ Module bmPrinterStatus
     End Function
 
     Public Function GetString(ByVal PtrStr As Integer) As String
-        Dim Buffer(255) As Char
 
         ' A zero pointer yields a single space rather than an empty string.
         If PtrStr = 0 Then
             GetString = " "
         Else
-            CopyMemory(VarPtr(Buffer), PtrStr, 256)
-            GetString = StripNulls(New String(Buffer))
+            GetString = StripNulls(Marshal.PtrToStringAnsi(New IntPtr(PtrStr), 256))
         End If
 
     End Function
@@ -214,9 +212,9 @@ Module bmPrinterStatus
     ''' </summary>
     Public Function PtrCtoVbString(ByVal Add As Long) As String
         Dim sTempRet(511) As Char
-        Dim lResult As Long
 
-        lResult = lstrcpy(New String(sTempRet), Add)
+        Dim sSrc As String = Marshal.PtrToStringAnsi(New IntPtr(Add)) & vbNullChar
+        sSrc.CopyTo(0, sTempRet, 0, Math.Min(sSrc.Length, sTempRet.Length))
 
         If InStr(1, New String(sTempRet), vbNullChar) = 0 Then
             PtrCtoVbString = ""
@@ -280,9 +278,6 @@ Module bmPrinterStatus
             If CBool(PI2Status And PRINTER_STATUS_PAPER_OUT) Then _
                 sPrinterStatusString = sPrinterStatusString + _
                                        "Paper Out  "
-            If CBool(PI2Status And PRINTER_STATUS_OUTPUT_BIN_FULL) Then _
-                sPrinterStatusString = sPrinterStatusString + _
-                                       "Output Bin Full  "
             If CBool(PI2Status And PRINTER_STATUS_PAPER_PROBLEM) Then _
                 sPrinterStatusString = sPrinterStatusString + _
                                        "Page Problem  "
@@ -386,14 +381,17 @@ Module bmPrinterStatus
         iStatus = EnumJobs(hPrinter, 0, -1, 2, CType(0, IntPtr), 0, iDefault, iJobNumber)
         ' A count of zero means there are no jobs to inspect, and the result stays "".
         If iDefault = 0 Then
+            ClosePrinter(hPrinter)
             Exit Function
         End If
         ' This gives iDefault + 1 bytes, one more than the size reported.
         ReDim sBuffer(iDefault)
+        Dim gchJobs As GCHandle = GCHandle.Alloc(sBuffer, GCHandleType.Pinned)
         ' On success, iJobNumber holds how many JOB_INFO_2 records were written.
-        iStatus = EnumJobs(hPrinter, 0, -1, 2, CType(VarPtr(sBuffer(0)), IntPtr), iDefault, iSize, iJobNumber)
+        iStatus = EnumJobs(hPrinter, 0, -1, 2, gchJobs.AddrOfPinnedObject(), iDefault, iSize, iJobNumber)
         If iStatus = 0 Then
             iLastError = Err.LastDllError
+            gchJobs.Free()
             ClosePrinter(hPrinter)
             Exit Function
         End If
@@ -402,8 +400,8 @@ Module bmPrinterStatus
         '
         For iJob = 0 To iJobNumber - 1 Step 1
             ' Records sit back to back from the start of the buffer, so job n starts at n *
-            ' Len(JobInfo).
-            CopyMemory(VarPtr(JobInfo), VarPtr(sBuffer(iJob * (Len(JobInfo)))), Len(JobInfo))
+            ' Marshal.SizeOf(JobInfo).
+            JobInfo = CType(Marshal.PtrToStructure(IntPtr.Add(gchJobs.AddrOfPinnedObject(), iJob * Marshal.SizeOf(JobInfo)), GetType(JOB_INFO_2)), JOB_INFO_2)
             ' pStatus is only present if a job has some non-default status
             sMsg = ""
             ' A nonzero pStatus means the driver supplied its own status text. That text goes into
@@ -421,22 +419,22 @@ Module bmPrinterStatus
                     If CBool(JobInfo.Status And 32) Then
                         sMsg = sMsg & "Off line  "
                         CheckPrinterError = "Off Line"
-                        Exit Function
+                        Exit For
                     End If
                     If CBool(JobInfo.Status And 1) Then
                         sMsg = sMsg & "Paused  "
                         CheckPrinterError = "Paused"
-                        Exit Function
+                        Exit For
                     End If
                     If CBool(JobInfo.Status And 2) Then
                         sMsg = sMsg & "Error  "
                         CheckPrinterError = "Error"
-                        Exit Function
+                        Exit For
                     End If
                     If CBool(JobInfo.Status And 64) Then
                         sMsg = sMsg & "Paper Out  "
                         CheckPrinterError = "Paper Out"
-                        Exit Function
+                        Exit For
                     End If
                     ' Printing and user intervention are added to sMsg only. They never set the
                     ' return value, so such a job returns "".
@@ -449,9 +447,10 @@ Module bmPrinterStatus
             End If
             ' Leaves after the first job whatever its status, so later jobs in the buffer are
             ' never examined.
-            Exit Function
+            Exit For
         Next
 
+        gchJobs.Free()
         ClosePrinter(hPrinter)
 
         Exit Function
