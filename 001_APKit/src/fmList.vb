@@ -69,6 +69,7 @@ ErrorHandler:
         psID = msID
 ExitHandler:
         On Error Resume Next
+        If sReader IsNot Nothing Then sReader.Close()
         Exit Sub
 ErrorHandler:
         ErrorProc("ShowForm")
