@@ -168,6 +168,8 @@ ErrExit:
         On Error Resume Next
         gvInvE_D = BKEINV
         InvFile.Close()
+        rsI.Close()
+        cnFI.Close()
         Exit Sub
 ErrHand:
         Call ErrorProc("cmdFixInvE_FIBO_Click")
