@@ -396,6 +396,9 @@ ErrorProc:
             regIE.SetValue("GlobalUserOffline", 0)
             lsMsg = _T("IE瀏覽器　為離線狀態=>更改設定OK", "")
         End If
+        regIE.Close()
+        Me.txtP0.AppendText(lsMsg)
+        Me.txtP0.AppendText(vbCrLf)
         Me.txtP0.AppendText("==============================================")
         Me.txtP0.AppendText(vbCrLf)
 

@@ -13,6 +13,7 @@ Public Class StartTests
             Assert.Equal(3, lMain.TabPage.TabCount)
             Assert.Contains("作業系統:", lMain.txtP0.Text)
             Assert.Contains("工作站代號:", lMain.txtP0.Text)
+            Assert.Contains("IE瀏覽器已是連線狀態", lMain.txtP0.Text)
             Assert.Equal("2021/11/01", lMain.txtDateB.Text)
 
             Dim lsClock As String = lMain.lblMode.Text
