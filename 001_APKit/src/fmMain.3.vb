@@ -857,9 +857,12 @@ ErrorHand:
         SaveSetting("BK3", "IP", "NextBatch", lsNextBatch)
         SaveSetting("BK3", "IP", "InvNoBE_Next", lsNextInvNoBE)
 
+        lbRet = True
+
 ExitHand:
         On Error Resume Next
         oFSr.Close()
+        adoUp.Close()
         cnDB.Close()
 
         cnDB = Nothing
