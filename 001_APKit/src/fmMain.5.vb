@@ -131,10 +131,10 @@ L1:
             s.Close()
         End If
 
-        oClnt.Close()
 L0:
         On Error Resume Next
 
+        oClnt.Close()
         oClnt = Nothing
 
         Exit Sub
@@ -364,6 +364,7 @@ L1:
 
             If LoadBK35Reg(lsFile) = False Then GoTo L0
             lsMsg = _T("本機設定復原完成", "")
+            txtP1.AppendText(vbCrLf & lsMsg & vbCrLf)
 
         End If
 L0:
@@ -478,13 +479,14 @@ L1:
         If Not bmADODB.GetNextXXNo("MPX", "YYYYMMDD", lnXXNo, lsXXNo, loCnct) Then
             lsMsg = _T("自動編號程序錯誤", "")
             frmMsg.ShowMsg(lsMsg, "", False)
-            Exit Sub
+            GoTo L0
         Else
             lsMsg = "Get:" & CStr(lnXXNo)
             frmMsg.ShowMsg(lsMsg, "", False)
         End If
 L0:
         On Error Resume Next
+        loCnct.Close()
         Exit Sub
 L1:
         ErrorProc("lblTitle_Click")
@@ -704,8 +706,8 @@ L1:
 
         lsMsg = _T("是否要將資料庫檔案壓縮為ZIP檔?", "")
         If frmSure.ShowMsg(lsMsg, "", True) Then
-            ' The ZIP always goes to D:, even when the folder was made under App.Path.
-            lsZIP = "D:\" & lsTime & ".zip"
+            ' The ZIP is written beside the backup folder, on the location the user chose.
+            lsZIP = lsDir & ".zip"
             If ZipDir(lsDir, lsZIP) Then
                 lsMsg = _T("產生壓縮檔:", "") & lsZIP
 

@@ -190,6 +190,7 @@ Public Class RestoreTests
             lDialogs.AnswerFile(Path.Combine(OldC, "BK35", "Reg_POS01.txt")).Answer(Of frmSure)(Sub(f) f.cmdOK.PerformClick())
             Press(lMain.cmdRestoreReg)
             Assert.EndsWith("修改日期: 0天前" & vbCrLf & "確定要使用此檔案復原嗎?", lDialogs.Seen(0))
+            Assert.EndsWith("本機設定復原完成" & vbCrLf, lMain.txtP1.Text)
         End Using
         Assert.Equal("POS07", GetSetting("BK3", "SYS", "POSID"))
     End Sub
