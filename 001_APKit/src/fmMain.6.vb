@@ -50,6 +50,7 @@ Partial Public Class fmMain
 ' Ex runs with On Error Resume Next, so cleanup cannot raise a second error back into e0.
 Ex:
         On Error Resume Next
+        If c1 IsNot Nothing Then c1.Close()
         Exit Sub
 
 e0:
@@ -581,6 +582,7 @@ e0:
             psMsg += vbCrLf + _T("本作業只適用工作站的還原")
             frmMsg.ShowMsg(psMsg)
             txtP1.AppendText(psMsg + vbCrLf)
+            GoTo Ex
         End If
 
         ' The main host's BK35 share must be reachable, or the restore stops here.
