@@ -428,10 +428,9 @@ TaxFreeItem:
             cInvE.ListNo = iSerno
             cInvE.LineType = ""
             dQty = 1
-            dPrice = dDiscAmt
             sText = "銷售:"
             sText = sText + CStr(dQty) + ":"
-            sText = sText + CStr(dPrice) + ":NT"
+            sText = sText + CStr(dPrice) + ":  "
             sText = sText + ":" + CStr(dPrice)
             cInvE.LineText = sText
             If cInvE.AddNew(poFC) = False Then

@@ -67,7 +67,7 @@ Public Class InvoiceRebuildTests
 
         RunJob()
 
-        Assert.Equal({"0 InvPreTaxAmt 74", "0 NTAmt 50", "1  Tea:2:20: :42", "2  Cake:1:50:NT:50", "3  銷售:1:34:NT:34"}, Lines())
+        Assert.Equal({"0 InvPreTaxAmt 72", "0 NTAmt 50", "1  Tea:2:20: :42", "2  Cake:1:50:NT:50", "3  銷售:1:32.381:  :32.381"}, Lines())
     End Sub
 
     <Fact>
