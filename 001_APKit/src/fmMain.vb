@@ -61,7 +61,7 @@ Partial Public Class fmMain
     ''' foreground change, and then the call returns zero.
     ''' </summary>
     <DllImport("User32.dll", EntryPoint:="SetForegroundWindow", CharSet:=CharSet.Auto, setlasterror:=True)> _
-    Public Shared Function SetForegroundWindow(ByVal Hwnd As IntPtr) As Long
+    Public Shared Function SetForegroundWindow(ByVal Hwnd As IntPtr) As Integer
     End Function
 
     Public Declare Auto Function FindWindowEx Lib "User32.dll" Alias "FindWindowEx" (ByVal hwndParent As IntPtr, _
@@ -79,9 +79,9 @@ Partial Public Class fmMain
     'cy:新的高度
     'wFlags:定位的大小选项
     <DllImport("User32.dll", EntryPoint:="SetWindowPos", CharSet:=CharSet.Auto, setlasterror:=True)> _
-    Public Shared Function SetWindowPos(ByVal hWnd As Long, _
- ByVal hWndInsertAfter As Long, ByVal X As Long, ByVal Y As Long, _
- ByVal cx As Long, ByVal cy As Long, ByVal wFlags As Long) As Object
+    Public Shared Function SetWindowPos(ByVal hWnd As IntPtr, _
+ ByVal hWndInsertAfter As IntPtr, ByVal X As Integer, ByVal Y As Integer, _
+ ByVal cx As Integer, ByVal cy As Integer, ByVal wFlags As Integer) As <MarshalAs(UnmanagedType.Bool)> Boolean
     End Function
 
     Declare Auto Function ShowWindow Lib "User32.dll" (ByVal handle As IntPtr, ByVal nCmdShow As Integer) As Boolean
