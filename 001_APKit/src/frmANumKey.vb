@@ -180,8 +180,10 @@ L1:
         ' The return type is Object and holds True or False. psInputText is filled even when the
         ' user cancels, so callers must test the return value.
         ShowInput = False
+        mbInputOK = False
         msDefault = psDefault
         lblMsg.Text = ""
+        Me.Text = ""
         txtKey.Text = psDefault
         txtKey.Focus()
         txtKey.SelectionStart = Len(txtKey.Text)
@@ -203,6 +205,7 @@ L1:
     ''' </summary>
     Function ShowInput2(ByRef psInputText As String, ByVal psLabel As String, Optional ByVal psDefault As String = "")
         ShowInput2 = False
+        mbInputOK = False
         msDefault = psDefault
         lblMsg.Text = psLabel
         txtKey.Text = psDefault
@@ -228,6 +231,7 @@ L1:
         On Error GoTo L1
         Dim vsKey As String = "", vsCode As String = ""
         EnterPWD = False
+        mbInputOK = False
 
         txtKey.Text = ""
 
