@@ -60,6 +60,10 @@ ErrShow:
             cmdExit.Text = psCancelButtonText
         End If
 
+        If Me.Visible Then
+            Me.Hide()
+        End If
+        Timer1.Enabled = False
         If Me.ShowDialog() = Windows.Forms.DialogResult.OK Then
             Sure = True
         Else
@@ -138,7 +142,7 @@ ErrShow:
         miTick = 0             '結束計數
         miWaitTime = piTimeOut
         Timer1.Interval = 1000
-        Timer1.Enabled = True
+        Timer1.Enabled = (piTimeOut > 0)
 
         ' With cmdExit hidden, the timer is the only button-free way out.
         If pbMustWait = True Then
@@ -176,7 +180,7 @@ ErrShow:
         miTick = 0             '結束計數
         miWaitTime = piTimeOut
         Timer1.Interval = 1000
-        Timer1.Enabled = True
+        Timer1.Enabled = (piTimeOut > 0)
 
         If pbMustWait = True Then
             cmdExit.Visible = False
@@ -208,6 +212,10 @@ ErrShow:
             cmdOK.Visible = False
         End If
         '-----
+        If Me.Visible Then
+            Me.Hide()
+        End If
+        Timer1.Enabled = False
         If Me.ShowDialog() = Windows.Forms.DialogResult.OK Then
             ShowMsg = True
             Exit Function
