@@ -90,6 +90,7 @@ Public Class frmNumKey
 
         ' Clears any mask left from an earlier InputPassword call on this form.
         txtKey.PasswordChar = ""
+        cmdNumP.Text = "."
         txtKey.Select()
 
         ' On cancel, psInputText is left unchanged and False is returned.
@@ -112,6 +113,7 @@ Public Class frmNumKey
         ' The dot key types "00" here, so a password never holds a decimal point.
         cmdNumP.Text = "00"
         txtKey.PasswordChar = "*"
+        txtKey.Text = ""
 
         If Me.ShowDialog() = Windows.Forms.DialogResult.OK Then
             psInputText = txtKey.Text
