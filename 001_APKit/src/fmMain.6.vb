@@ -506,7 +506,7 @@ e0:
         Dim psMainDir As String, psPosDir As String
         Dim psUsbDiskC As String, psUsbDiskD As String
         Dim psRegFile As String
-        Dim psInvE As String, psDBInvE_Dir As String, psInv_PrintType As String
+        Dim psLastInvNo As String, psBakPath As String, psBNo As String
         Dim psSrcPath As String
         Dim bNeedLoadMainRegFile As Boolean
 
@@ -617,7 +617,7 @@ L1:
 
         Dim psSrcName As String = ""
         psSrcName = GetSetting("BK3", "SYS", "POSID", "")
-        If Not CheckDBInfo(psMainDir, psSrcName, psDBInvE_Dir, psInvE, psInv_PrintType) Then
+        If Not CheckDBInfo(psMainDir, psSrcName, psBakPath, psLastInvNo, psBNo) Then
             GoTo Ex
         End If
 
@@ -662,7 +662,7 @@ L0:
             If psSrcPath <> "" Then
                 psMsg = _T("..找到電子發票資料夾:") + psSrcPath
                 txtP1.AppendText(psMsg + vbCrLf)
-                If bmBK3.RestoreInvE_Reg(psInv_PrintType, psInvPrintPort, psSrcPath) Then
+                If bmBK3.RestoreInvE_Reg(psBNo, psInvPrintPort, psSrcPath) Then
                     psMsg = _T("03.電子發票資料復原完成")
                     txtP1.AppendText(psMsg + vbCrLf)
                 Else
