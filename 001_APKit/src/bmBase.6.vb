@@ -62,7 +62,7 @@ ErrorHandler:
             Try
                 ' Share mode 0 opens the port exclusively, so a second open of the same port fails
                 ' until PortClose is called.
-                HandleCom = CreateFile(psPort, GENERIC_READ Or GENERIC_WRITE, 0, IntPtr.Zero, OPEN_EXISTING, FILE_ATTRIBUTE_NORMAL, CType(Nothing, IntPtr))
+                HandleCom = CreateFile(psPort, GENERIC_READ Or GENERIC_WRITE, 0, IntPtr.Zero, OPEN_EXISTING, FILE_ATTRIBUTE_NORMAL, IntPtr.Zero)
                 If HandleCom.ToInt32 = INVALID_HANDLE_VALUE Then
                     Throw New CommException("Com Port Open Error!!" & psPort)
                 End If
@@ -118,7 +118,7 @@ ErrorHandler:
         End If
         'LPT_Port
         Try
-            HandleCom = CreateFile(psPort, GENERIC_READ Or GENERIC_WRITE, 0, IntPtr.Zero, OPEN_EXISTING, FILE_ATTRIBUTE_NORMAL, CType(Nothing, IntPtr))
+            HandleCom = CreateFile(psPort, GENERIC_READ Or GENERIC_WRITE, 0, IntPtr.Zero, OPEN_EXISTING, FILE_ATTRIBUTE_NORMAL, IntPtr.Zero)
             If HandleCom.ToInt32 = INVALID_HANDLE_VALUE Then
                 Throw New CommException("LPT Port Open Error!!" & psPort)
             End If

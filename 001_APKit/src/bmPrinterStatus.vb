@@ -369,7 +369,7 @@ Module bmPrinterStatus
         iSize = iDefault
         ' Passing sBuffer(0) ByRef hands over the address of the first byte, so the API fills the
         ' whole array.
-        iStatus = GetPrinter(CType(hPrinter.ToInt32, Int32), 2, sBuffer(0), iSize, iDefault)
+        iStatus = GetPrinter(hPrinter.ToInt32, 2, sBuffer(0), iSize, iDefault)
         If iStatus = 0 Then
             iLastError = Err.LastDllError
             ClosePrinter(hPrinter)
@@ -378,7 +378,7 @@ Module bmPrinterStatus
 
         CopyMemory(VarPtr(Pinfo2), VarPtr(sBuffer), Len(Pinfo2))
         ' Call API to get information about current jobs
-        iStatus = EnumJobs(hPrinter, 0, -1, 2, CType(0, IntPtr), 0, iDefault, iJobNumber)
+        iStatus = EnumJobs(hPrinter, 0, -1, 2, IntPtr.Zero, 0, iDefault, iJobNumber)
         ' A count of zero means there are no jobs to inspect, and the result stays "".
         If iDefault = 0 Then
             ClosePrinter(hPrinter)
