@@ -568,8 +568,8 @@ ErrorHand:
         Dim lnCnt As Integer
         Dim lsWorkMsg As String
 
-        lsBottom1 = ""
-        lsBottom2 = ""
+        lsBottom1 = BottomLine1
+        lsBottom2 = BottomLine2
         lsEndMonth = ""
         Dim lsSeq As String = ""
         mvInvEPrintLogo = UCase(GetSetting("BK3", "IP", "chkInvEPrintLogo", ""))
@@ -1245,7 +1245,7 @@ ErrorHand:
         Resume Next
     End Function
 
-    Private Sub InvHead(ByVal piPtr As IntPtr, ByVal piPage As Integer, ByVal piLine As Integer)
+    Private Sub InvHead(ByVal piPtr As IntPtr, ByRef piPage As Integer, ByRef piLine As Integer)
         On Error GoTo ErrorHand
         Static msOther As String
         Dim liPrintPtr As IntPtr
@@ -1332,9 +1332,9 @@ ErrorHand:
             gvInvPrintTime = Now
 
             If mvChkPrintTime = "Y" Then
-                lsEMsg = "日期:" & Format(gvInvPrintTime, "YYYY-MM-DD") & " " & Format(gvInvPrintTime, "HH:mm") & vbLf
+                lsEMsg = "日期:" & Format(gvInvPrintTime, "yyyy-MM-dd") & " " & Format(gvInvPrintTime, "HH:mm") & vbLf
             Else
-                lsEMsg = "日期:" & Format(gvInvPrintTime, "YYYY-MM-DD") & vbLf
+                lsEMsg = "日期:" & Format(gvInvPrintTime, "yyyy-MM-dd") & vbLf
             End If
             Call EP_Put(lsPrinterPort, liPrintPtr, lsEMsg)
 
@@ -1417,7 +1417,7 @@ ErrorHand:
         Dim lsPayMode As String
         Dim lsItem As String
         Dim lnItemAmt As Decimal
-        Dim lnQty As Decimal
+        Dim lnQty As Object
         Dim lnCash As Integer
         Dim lcPrintTotal As String = False
         Dim lnTaxAmt As Object
@@ -1982,7 +1982,7 @@ ErrorHand:
             End If
         End If
 
-        lsEMsg = Chr(&H1B) & "d" & Chr(mcTLINES - lnLine)
+        lsEMsg = Chr(&H1B) & "d" & Chr(Math.Max(mcTLINES - lnLine, 0))
         Call EP_Put(lsPrinterPort, liPrintPtr, lsEMsg)
 
         lsEMsg = Chr(&H1B) & "o"
@@ -2221,6 +2221,7 @@ ErrorHand:
                 lnQty = Val(lsDetails(1) & "")
                 lsItmType = lsDetails(3) & ""
                 lnPrice = Val(lsDetails(4) & "")
+                lnTotAmt = lnTotAmt + Val(lsDetails(2) & "")
                 lsMsg = lsItmDscp
                 lsWorkMsg = "X" & lnQty & "  $" & lnPrice & ""
                 lnCnt = Encoding.Default.GetByteCount(lsItmDscp) + Len(lsWorkMsg)
@@ -2273,7 +2274,7 @@ ErrorHand:
         End If
 
         If LeftFS(Remark, 3) = "C/N" Then
-            lsMsg = Remark
+            lsMsg = "C/N:XXXX-" & Right(Remark, 4)
             lsEMsg = lsMsg & vbCrLf
             Call EP_Put(lsPrinterPort, liPrintPtr, lsEMsg)
         End If
@@ -2404,6 +2405,7 @@ ErrorHand:
             lnQty = ValFS(lsDetails(1) & "")
             lsItmType = lsDetails(3) & ""
             lnPrice = ValFS(lsDetails(4) & "")
+            lnTotAmt = lnTotAmt + ValFS(lsDetails(2) & "")
             lsMsg = lsItmDscp
             lsWorkMsg = "X" & lnQty & "  $" & lnPrice & ""
             lnCnt = Encoding.Default.GetByteCount(lsItmDscp) + Len(lsWorkMsg)
@@ -2446,7 +2448,7 @@ ErrorHand:
 
 
         If LeftFS(Remark, 3) = "C/N" Then
-            lsMsg = Remark
+            lsMsg = "C/N:XXXX-" & Right(Remark, 4)
             lsEMsg = lsMsg & vbCrLf
             Call EP_Put(lsPrinterPort, liPrintPtr, lsEMsg)
         End If

@@ -588,10 +588,6 @@ ErrHand:
 
         CheckINVPrint = False
 
-        If UCase(Mid(pvInvPrintPort, 1, 3)) <> "COM" Then
-            GoTo LeaveFor
-        End If
-
         sMsg = ""
 
         If UCase(Mid(pvInvPrintPort, 1, 3)) <> "COM" Then

@@ -196,7 +196,7 @@ Err_:
         Dim lsErrMsg As String = ""
         Select Case UCase(LeftFS(psPrinter, 3))
             Case "COM", "LPT"
-                If PortOpen(psPrinter, piPtr, 9600, 0, 1000, 8) = False Then
+                If PortOpen(psPrinter, piPtr, piBaudRate, piParity, 1000, 8) = False Then
                     Exit Function
                 End If
             Case Else
@@ -495,7 +495,7 @@ Err_:
                 End If
                 PortPut(liPort, paCMD)
                 Pause(0.1)
-                PortRead(liPort, paResponse, liLen, 0)
+                lbRes = PortRead(liPort, paResponse, liLen, 0)
                 PortClose(liPort)
             Case Else
                 If InStr(psPrinter, ".") > 0 Then

@@ -820,7 +820,7 @@ ErrH:
             nRead = pSR.Read(readBuffer, 0, readBuffer.Length)
             If nRead <= 0 Then
                 vStep = "02.i<=0"
-                Exit Do
+                GoTo ExitH
             End If
 
             vStep = "03"
@@ -834,10 +834,10 @@ ErrH:
                     '--------------------------------------------------------------------------------------
                     '   若已經收到 end byte, 但PackageByte為空的, 就代表物件送過來了.....
                     '--------------------------------------------------------------------------------------
-                    ReDim receiveBytes(endBytePosition)
+                    ReDim receiveBytes(endBytePosition - 1)
                     Buffer.BlockCopy(readBuffer, 0, receiveBytes, 0, endBytePosition)
                 Else
-                    ReDim Preserve receiveBytes(readBytes + endBytePosition)
+                    ReDim Preserve receiveBytes(readBytes + endBytePosition - 1)
                     Buffer.BlockCopy(readBuffer, 0, receiveBytes, readBytes, endBytePosition)
                 End If
 

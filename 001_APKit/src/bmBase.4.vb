@@ -384,10 +384,10 @@ ErrProc:
         Dim psExe As String = ""
         Dim psArg As String = ""
         Dim iPos As Integer = 0
-        ' The command is split at the first space, so a program path that contains a space is cut
-        ' there. The arguments keep the leading space.
+        ' A command that is not a whole file path is split at the first space. The arguments keep
+        ' the leading space.
         iPos = InStr(psCmd, " ", CompareMethod.Text)
-        If iPos <= 0 Then
+        If iPos <= 0 OrElse FileExists(psCmd) Then
             psExe = psCmd
         Else
             psExe = Mid(psCmd, 1, iPos - 1)
@@ -428,7 +428,7 @@ ErrProc:
         Dim iPos As Integer = 0
         Dim procID As Integer
         iPos = InStr(psCmd, " ", CompareMethod.Text)
-        If iPos <= 0 Then
+        If iPos <= 0 OrElse FileExists(psCmd) Then
             psExe = psCmd
         Else
             psExe = Mid(psCmd, 1, iPos - 1)

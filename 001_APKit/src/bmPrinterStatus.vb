@@ -170,7 +170,8 @@ Module bmPrinterStatus
     Public Const JOB_STATUS_RESTART = &H800
 
     ''' <summary>
-    ''' Callers pass the Integer result straight to CopyMemory as a raw address.
+    ''' The pin is freed before the address is returned, and a value type is boxed first, so the
+    ''' address is neither lasting nor that of the caller's variable.
     ''' </summary>
     Public Function VarPtr(ByVal e As Object) As Integer
         Dim gch As GCHandle = GCHandle.Alloc(e, GCHandleType.Pinned)
@@ -376,7 +377,9 @@ Module bmPrinterStatus
             Exit Function
         End If
 
-        CopyMemory(VarPtr(Pinfo2), VarPtr(sBuffer), Len(Pinfo2))
+        Dim gchInfo As GCHandle = GCHandle.Alloc(sBuffer, GCHandleType.Pinned)
+        Pinfo2 = CType(Marshal.PtrToStructure(gchInfo.AddrOfPinnedObject(), GetType(PRINTER_INFO_2)), PRINTER_INFO_2)
+        gchInfo.Free()
         ' Call API to get information about current jobs
         iStatus = EnumJobs(hPrinter, 0, -1, 2, IntPtr.Zero, 0, iDefault, iJobNumber)
         ' A count of zero means there are no jobs to inspect, and the result stays "".

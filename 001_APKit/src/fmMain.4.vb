@@ -224,9 +224,8 @@ ErrProc:
 
         '-------Check D Disk----------
         di = New System.IO.DirectoryInfo(AddBackslash(psFromDiskD, "\") & "BK35_SD")
-        ' GetFiles raises if the BK35_SD folder is missing on either drive, and the whole check
-        ' then returns False. Files on D are listed before those on C.
-        fiArr = di.GetFiles("Reg_*.txt")
+        ' A drive without the BK35_SD folder adds no files. Files on D are listed before those on C.
+        fiArr = If(di.Exists, di.GetFiles("Reg_*.txt"), New IO.FileInfo() {})
         For Each fri In fiArr
             msTemp = ""
             msTemp = msTemp & fri.FullName & vbTab
@@ -238,7 +237,7 @@ ErrProc:
 
         '-------Check C Disk----------
         diC = New System.IO.DirectoryInfo(AddBackslash(psFromDiskC, "\") & "BK35_SD")
-        fiArr = diC.GetFiles("Reg_*.txt")
+        fiArr = If(diC.Exists, diC.GetFiles("Reg_*.txt"), New IO.FileInfo() {})
         For Each fri In fiArr
             msTemp = ""
             msTemp = msTemp & fri.FullName & vbTab
@@ -607,7 +606,7 @@ ErrProc:
         msTemp = "CD . "
         WriteText(msTemp, msBat, Nothing)
 
-        msTemp = "osql -E -i " & msFile
+        msTemp = "osql -E -i """ & msFile & """"
         WriteText(msTemp, msBat, Nothing)
 
         msTemp = "pause " & _T("作業完成", "")
@@ -677,7 +676,7 @@ ErrProc:
         msTemp = "CD . "
         WriteText(msTemp, msBat, Nothing)
 
-        msTemp = "osql -E -i " & msFile
+        msTemp = "osql -E -i """ & msFile & """"
         WriteText(msTemp, msBat, Nothing)
 
         msTemp = "pause " & _T("作業完成", "")

@@ -74,13 +74,27 @@ Public Class NetworkJobTests
         End Using
     End Sub
 
-    ''' <summary>SockSendRecv frames a request with ETX and returns the reply up to its ETX.</summary>
+    ''' <summary>SockSendRecv frames a request with ETX and returns the reply up to its ETX; a reply cut off before its ETX fails.</summary>
     <Fact>
     Public Sub SockSendRecvFramesTheRequestAndTheReplyWithETX()
         Using lClient As New Net.Sockets.TcpClient("127.0.0.1", 3501)
             Dim lsReply As String = ""
             Assert.True(SockSendRecv(lClient.GetStream(), "BK35ECHOSV001111", lsReply))
-            Assert.Equal("BK35ECHOSV00000001127.0.0.1", lsReply.TrimEnd(ChrW(0)))
+            Assert.Equal("BK35ECHOSV00000001127.0.0.1", lsReply)
         End Using
+
+        Dim lListener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        lListener.Start()
+        Dim lServer = Threading.Tasks.Task.Run(Sub()
+                                                   Using lPeer As Net.Sockets.TcpClient = lListener.AcceptTcpClient()
+                                                       lPeer.GetStream().Read(New Byte(99) {}, 0, 100)
+                                                       lPeer.GetStream().Write({66, 75}, 0, 2)
+                                                   End Using
+                                               End Sub)
+        Using lClient As New Net.Sockets.TcpClient("127.0.0.1", CType(lListener.LocalEndpoint, Net.IPEndPoint).Port)
+            Assert.False(SockSendRecv(lClient.GetStream(), "BK35ECHOSV001111", ""))
+        End Using
+        lServer.Wait()
+        lListener.Stop()
     End Sub
 End Class

@@ -195,14 +195,13 @@ Public Class RestoreTests
         Assert.Equal("POS07", GetSetting("BK3", "SYS", "POSID"))
     End Sub
 
-    ''' <summary>Found on the old disk's D:, the workstation's Reg file is loaded and its database read.</summary>
+    ''' <summary>Found on the old disk's C:, whose D: has no BK35_SD folder, the workstation's Reg file is loaded and its database read.</summary>
     <Fact>
     Public Sub RecoverWSLoadsTheWorkstationsRegFileAndReadsTheHostsDatabase()
         Run("BKSQL", "TRUNCATE xxPARAM, Invoice")
         LayOutOldDisk()
         Directory.CreateDirectory(Path.Combine(OldC, "BK35_SD"))
-        Directory.CreateDirectory(Path.Combine(OldD, "BK35_SD"))
-        File.WriteAllLines(Path.Combine(OldD, "BK35_SD", "Reg_WS01.txt"), {"BK3,SYS,POSID,WS01", "BK3,SYS,InvE,N"})
+        File.WriteAllLines(Path.Combine(OldC, "BK35_SD", "Reg_WS01.txt"), {"BK3,SYS,POSID,WS01", "BK3,SYS,InvE,N"})
         Using lMain As New fmMain, lDialogs As New Dialogs
             lMain.Show()
             lMain.cboUsbDiskC.Text = OldC

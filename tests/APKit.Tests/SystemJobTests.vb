@@ -84,12 +84,21 @@ Public Class SystemJobTests
             Press(lMain.cmdDetachDB)
         End Using
         Assert.Equal({"USE master; ", "GO ", "DBCC CHECKDB ('BK35MENU');", "GO "}, Script("CheckDB.sql"))
-        Assert.Contains("osql -E -i " & App.Path & "\CheckDB.sql", Script("CheckDB.bat"))
+        Assert.Contains("osql -E -i """ & App.Path & "\CheckDB.sql""", Script("CheckDB.bat"))
+        Assert.Contains("osql -E -i """ & App.Path & "\RepairDB.sql""", Script("RepairDB.bat"))
         Assert.Equal({"ALTER DATABASE [BKSQL] SET SINGLE_USER WITH ROLLBACK IMMEDIATE;", "DBCC CHECKDB ('BKSQL',  REPAIR_ALLOW_DATA_LOSS);", "ALTER DATABASE [BKSQL] SET MULTI_USER;"},
                      Script("RepairDB.sql").Where(Function(l) l.Contains("BKSQL")))
         Assert.Equal({"exec sp_attach_db 'BK35MENU', 'C:\BK35\SQLDATA\BK35MENU.mdf', 'C:\BK35\SQLDATA\BK35MENU.ldf'", "exec sp_attach_db 'BKSQL', 'C:\BK35\SQLDATA\BKSQL.mdf', 'C:\BK35\SQLDATA\BKSQL.ldf'"},
                      Script("AttachDB.sql").Where(Function(l) l.Contains("sp_attach_db")))
         Assert.Equal({"exec sp_detach_db 'BK35MENU'", "GO ", "exec sp_detach_db 'BKSQL'", "GO "}, Script("DetachDB.sql"))
+    End Sub
+
+    <Fact>
+    Public Sub ShellAndWaitRunsAProgramWhosePathHoldsASpace()
+        Dim lsProgram As String = Path.Combine(Path.GetTempPath(), "apkit space", "true")
+        Directory.CreateDirectory(Path.GetDirectoryName(lsProgram))
+        File.Copy("/bin/true", lsProgram, True)
+        Assert.True(ShellAndWait(lsProgram, 0, 5))
     End Sub
 
     <Fact>
