@@ -30,6 +30,7 @@ Partial Module bmBK3
         Dim iCol As Object
         Dim stemp1
         Dim iRNo
+        Dim lCmd As ADODB.Command
 
         If pvDir = "" Then Exit Function
         If Not DirExists(pvDir) Then Exit Function
@@ -94,7 +95,7 @@ Partial Module bmBK3
                         GoTo Exit_Function
 
                 End Select
-                bExist = goFC.TableExists(vTableName)
+                bExist = Not (vTableName Like "*[!0-9A-Z_]*") AndAlso goFC.TableExists(vTableName)
                 If Not bExist Then
                     vErrInfo = "Table" & _T("不存在", "") & ",TableName = " & vTableName
                     GoTo Exit_Function
@@ -103,7 +104,7 @@ Partial Module bmBK3
                     ' get field name
                     vSR2 = v_sr.ReadLine
                     iL = iL + 1
-                    If Len(vSR2) < 1 Then
+                    If Len(vSR2) < 1 Or vSR2 Like "*[!0-9A-Z_,]*" Then
                         vErrInfo = _T("欄位定義行的格式錯誤", "") & ",TableName = " & vTableName
                         GoTo Exit_Function
                     End If
@@ -131,6 +132,8 @@ Partial Module bmBK3
             If vTableName = "" Then Continue Do
             If Len(vSR2) < 1 Then Continue Do
             vExeStr = ""
+            lCmd = New ADODB.Command
+            lCmd.ActiveConnection = goFC.Connection
 
             vArr = Split(vSR2, ",", -1, vbTextCompare)
             For iCol = 0 To UBound(vArr)
@@ -151,17 +154,19 @@ Partial Module bmBK3
                 End Select
                 If iCol = iRNo Then
                 ElseIf vExeStr = "" Then
-                    vExeStr = vArr(iCol)
+                    vExeStr = "?"
                 Else
-                    vExeStr = vExeStr & "," & vArr(iCol)
+                    vExeStr = vExeStr & ",?"
                 End If
+                If iCol <> iRNo Then lCmd.Parameters.Append(lCmd.CreateParameter(, DataTypeEnum.adVarWChar, ParameterDirectionEnum.adParamInput, Len(vArr(iCol)), IIf(vArr(iCol) = "NULL", DBNull.Value, UnQuot(vArr(iCol)))))
             Next
 
             iT = iT + 1
             vSQL = "INSERT INTO " & vTableName
             vSQL = vSQL & " ( " & vFields & " ) "
             vSQL = vSQL & " Values ( " & vExeStr & " ) "
-            goFC.Execute(vSQL)
+            lCmd.CommandText = vSQL
+            lCmd.Execute()
             DoEvents()
         Loop
         bFirstLine = True
@@ -201,6 +206,7 @@ Err_Renamed:
         Dim vTableName As String
         Dim vDateP2
         Dim vExeStr As String
+        Dim lCmd As ADODB.Command
 
         vDateStr = GetFileName(psFileName)
         vDateP2 = Mid(vDateStr, 3, 8)
@@ -233,6 +239,7 @@ Err_Renamed:
                 sLine = v_sr.ReadLine
                 iL = iL + 1
                 If Len(sLine) < 1 Then Exit Do
+                If vTableName Like "*[!0-9A-Z_]*" Or sLine Like "*[!0-9A-Z_,]*" Then GoTo Exit_Function
                 vArr = Split(sLine, ",", -1, vbTextCompare)
                 For ii = viStartField To UBound(vArr)
                     If ii = viStartField Then
@@ -252,6 +259,8 @@ Err_Renamed:
             End If
 
             If Len(sLine) < 1 Then Continue Do
+            lCmd = New ADODB.Command
+            lCmd.ActiveConnection = goFC.Connection
             vArr = Split(sLine, ",", -1, vbTextCompare)
             For ii = viStartField To UBound(vArr)
                 If Len(vArr(ii)) < 1 Then vArr(ii) = "NULL"
@@ -273,17 +282,19 @@ Err_Renamed:
                         End If
                 End Select
                 If ii = viStartField Then
-                    vExeStr = vArr(ii)
+                    vExeStr = "?"
                 Else
-                    vExeStr = vExeStr & "," & vArr(ii)
+                    vExeStr = vExeStr & ",?"
                 End If
+                lCmd.Parameters.Append(lCmd.CreateParameter(, DataTypeEnum.adVarWChar, ParameterDirectionEnum.adParamInput, Len(vArr(ii)), IIf(vArr(ii) = "NULL", DBNull.Value, UnQuot(vArr(ii)))))
             Next
 
             viRecCount = viRecCount + 1
             vSQL = "INSERT INTO " & vTableName
             vSQL = vSQL & " ( " & vFields & " ) "
             vSQL = vSQL & " Values ( " & vExeStr & " ) "
-            goFC.Execute(vSQL)
+            lCmd.CommandText = vSQL
+            lCmd.Execute()
         Loop
 
         piRecCount = viRecCount

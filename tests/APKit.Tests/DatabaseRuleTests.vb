@@ -56,4 +56,17 @@ Public Class DatabaseRuleTests
         Assert.False(lRS.MoveNext())
         Assert.True(lRS.EOF)
     End Sub
+
+    ''' <summary>An import file's text goes in as values: a quote stays in the text, an empty field is NULL.</summary>
+    <Fact>
+    Public Sub LoadBK3DDfileInsertsTheFilesFieldsAsValues()
+        Run("BKSQL", "TRUNCATE xxPARAM")
+        Dim lsFile As String = Path.Combine(Path.GetTempPath(), "DD20261217_01.txt")
+        File.WriteAllLines(lsFile, {"TABLECSV,xxPARAM", "ParamID,ParamValue", "#Buyer#,#O'Brien#", "#Empty#,"})
+        goFC = New FitsConnection(BKSQL)
+        Dim liCount As Integer
+        Assert.True(LoadBK3DDfile(lsFile, liCount))
+        Assert.Equal(2, liCount)
+        Assert.Equal({"Buyer O'Brien", "Empty NULL"}, Column("BKSQL", "SELECT ParamID || ' ' || coalesce(ParamValue, 'NULL') FROM xxPARAM ORDER BY RNo"))
+    End Sub
 End Class
