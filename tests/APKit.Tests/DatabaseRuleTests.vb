@@ -65,7 +65,12 @@ Public Class DatabaseRuleTests
         File.WriteAllLines(lsFile, {"TABLECSV,xxPARAM", "ParamID,ParamValue", "#Buyer#,#O'Brien#", "#Empty#,"})
         goFC = New FitsConnection(BKSQL)
         Dim liCount As Integer
-        Assert.True(LoadBK3DDfile(lsFile, liCount))
+        Try
+            Assert.True(LoadBK3DDfile(lsFile, liCount))
+        Finally
+            goFC.Close()
+            goFC = Nothing
+        End Try
         Assert.Equal(2, liCount)
         Assert.Equal({"Buyer O'Brien", "Empty NULL"}, Column("BKSQL", "SELECT ParamID || ' ' || coalesce(ParamValue, 'NULL') FROM xxPARAM ORDER BY RNo"))
     End Sub
